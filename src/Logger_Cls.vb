@@ -26,7 +26,7 @@ Public Class Logger_Cls
         Dim strAppDataCommonDir As String
         Dim strDirRoot As String
         strAppDataCommonDir = "imSalesAssistPro Data"
-        strDirRoot = Directory.GetDirectoryRoot(Environment.SystemDirectory)
+        strDirRoot = Directory.GetDirectoryRoot(If(Environment.SystemDirectory = "", "/", Environment.SystemDirectory))
         strAppDataCommonDir = strDirRoot & strAppDataCommonDir
         If Directory.Exists(strAppDataCommonDir) = False Then
             Try

@@ -44,9 +44,9 @@ Partial Public Class Main_Frm
 
             AddToList(MessageStr)
             dtLicense = Lobj_DBSetting.GetDataTable("select * from Z_License")
-            Dim LicenseList As New List(Of License_Cls)
+            Dim LicenseList As New List(Of LicenseService.License_Cls)
             For i As Integer = 0 To dtLicense.Rows.Count - 1
-                Dim Lic As New License_Cls
+                Dim Lic As New LicenseService.License_Cls
                 Lic.DeviceID = dtLicense.Rows(i).Item("DeviceID")
                 Lic.Platform = dtLicense.Rows(i).Item("Platform")
                 Lic.Model = dtLicense.Rows(i).Item("Model")
@@ -69,7 +69,7 @@ Partial Public Class Main_Frm
             Dim add As System.ServiceModel.EndpointAddress = New System.ServiceModel.EndpointAddress("http://" + URL_TextBox.Text + "/LicenseService.asmx")
             Client.Endpoint.Address = add
 
-            Dim ServerLicenses As List(Of License_Cls) = Client.RefreshCompanyLicense(LicenseList, CompanyKey, CompanyName1)
+            Dim ServerLicenses As List(Of LicenseService.License_Cls) = Client.RefreshCompanyLicense(LicenseList, CompanyKey, CompanyName1)
             If ServerLicenses.Count > 0 Then
                 If ServerLicenses(0).Respon = "Ok" Then
                     For i As Integer = 0 To ServerLicenses.Count - 1

@@ -391,7 +391,7 @@ Partial Public Class Main_Frm
         Dim str_Folder As String = "elvaDor Data"
         ' Root of the system drive, e.g. C:\Windows\system32 gives "C:\", so the folder is
         ' "C:\elvaDor Data" with no extra separator.
-        Dim rootDirectory As String = System.IO.Directory.GetDirectoryRoot(Environment.SystemDirectory)
+        Dim rootDirectory As String = System.IO.Directory.GetDirectoryRoot(If(Environment.SystemDirectory = "", "/", Environment.SystemDirectory))
         str_Folder = rootDirectory + str_Folder
         If Not Directory.Exists(str_Folder) Then
             Try
@@ -416,6 +416,26 @@ Partial Public Class Main_Frm
 
         ' False only when the file is still absent after the attempt to write defaults.
         Return False
+    End Function
+
+    ''' <summary>
+    ''' Writes the config file that LoadDatabaseConfig reads; Nothing writes the current Lobj_DatabaseConfig.
+    ''' </summary>
+    Private Sub SaveDatabaseConfig(ByVal obj_Config As ServerConfig_Cls)
+        Dim str_Folder As String = System.IO.Directory.GetDirectoryRoot(If(Environment.SystemDirectory = "", "/", Environment.SystemDirectory)) + "elvaDor Data"
+        If obj_Config Is Nothing Then obj_Config = Lobj_DatabaseConfig
+        If Not Directory.Exists(str_Folder) Then Directory.CreateDirectory(str_Folder)
+        MySerializer_Cls.SerializeIntoFile(str_Folder & "\GatewayConfig.xml", obj_Config)
+    End Sub
+
+    Private Function IsDBSettingValid() As Boolean
+        Return Lobj_DatabaseConfig.DBServer <> "" AndAlso Lobj_DatabaseConfig.DBName <> "" AndAlso Lobj_DatabaseConfig.AcUser <> ""
+    End Function
+
+    Private Function IsIpValid() As Boolean
+        Dim obj_Ip As System.Net.IPAddress = Nothing
+        Return System.Net.IPAddress.TryParse(IpAddr_CBox.Text, obj_Ip) AndAlso obj_Ip.AddressFamily = System.Net.Sockets.AddressFamily.InterNetwork AndAlso _
+               System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName()).Contains(obj_Ip)
     End Function
 
 #End Region

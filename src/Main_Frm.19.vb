@@ -14,6 +14,18 @@ Partial Public Class Main_Frm
     Delegate Sub SetTextCallback(ByVal [text] As String)
 
     ''' <summary>
+    ''' Appends a line to the log list; a call from another thread is marshalled to the form's thread.
+    ''' </summary>
+    Private Sub AddToList(ByVal [text] As String)
+        If Log_LBox.InvokeRequired Then
+            Log_LBox.BeginInvoke(New SetTextCallback(AddressOf AddToList), [text])
+        Else
+            Log_LBox.Items.Add(Now.ToString("yyyy-MM-dd HH:mm:ss") & "  " & [text])
+            Log_LBox.TopIndex = Log_LBox.Items.Count - 1
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Adds Z_License.AllowCSNegativeQty when it is missing. Returns False only when the column is
     ''' still absent after the ALTER. Any exception is logged and the method still returns True.
     ''' </summary>
@@ -316,6 +328,60 @@ Partial Public Class Main_Frm
             Lobj_Logger.LogException("", str_FunctName, ex)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Connects to the book named in the config file, logs the accounting user in, creates the gateway's
+    ''' tables and views and shows the saved settings. Returns whether the connection stands.
+    ''' </summary>
+    Private Function InitDBSetting() As Boolean
+        Dim str_FunctName As String = "InitDBSetting"
+        Dim dt_Setting As DataTable
+        Try
+            AddToList("Connecting to database " & Lobj_DatabaseConfig.DBName & " on " & Lobj_DatabaseConfig.DBServer)
+            Lobj_DBSetting = New BCE.Data.DBSetting(BCE.Data.DBServerType.SQL2000, Lobj_DatabaseConfig.DBServer, Lobj_DatabaseConfig.DBUser, Lobj_DatabaseConfig.DBPassword, Lobj_DatabaseConfig.DBName)
+            BCE.AutoCount.MainEntry.Startup.Default.SubProjectStartup(Lobj_DBSetting)
+            If Not BCE.AutoCount.Authentication.UserAuthentication.GetOrCreate(Lobj_DBSetting).Login(Lobj_DatabaseConfig.AcUser, Std.Utilities.DataProtection.StringProtection_Cls.Decrypt(Lobj_DatabaseConfig.AcPassword)) Then
+                AddToList("Login failed for user " & Lobj_DatabaseConfig.AcUser)
+                Lobj_Logger.LogEntry("", str_FunctName, "Login failed for user " & Lobj_DatabaseConfig.AcUser, TraceEventType.Error)
+                SysStatus_TSLabel.Text = "Database login failed"
+                Return False
+            End If
+            CheckGatewayTables()
+            CheckGatewayView()
+
+            dt_Setting = Lobj_DBSetting.GetDataTable("select * from Z_GatewaySetting", False)
+            If dt_Setting.Rows.Count > 0 Then
+                Notification_CheckBox.Checked = Not IsDBNull(dt_Setting.Rows(0)("Notification")) AndAlso dt_Setting.Rows(0)("Notification")
+                Duplicate_CheckBox.Checked = Not IsDBNull(dt_Setting.Rows(0)("CheckDuplicate")) AndAlso dt_Setting.Rows(0)("CheckDuplicate")
+                LatestHistoryPrice_RadioButton.Checked = (Convert.ToString(dt_Setting.Rows(0)("DefaultUnitPrice")) = "Latest History Price")
+                SellingPrice_RadioButton.Checked = Not LatestHistoryPrice_RadioButton.Checked
+                URL_TextBox.Text = Convert.ToString(dt_Setting.Rows(0)("Url"))
+            End If
+            dt_Setting = Lobj_DBSetting.GetDataTable("select * from Z_PrintingSetting", False)
+            If dt_Setting.Rows.Count > 0 Then
+                NoOfCopyTaxInvoice_NumericUpDown.Value = dt_Setting.Rows(0)("NoOfCopyTaxInvoice")
+                NoOfCopyStockReturn_NumericUpDown.Value = dt_Setting.Rows(0)("NoOfCopyStockReturn")
+                NoOfCopyPaymentReceipt_NumericUpDown.Value = dt_Setting.Rows(0)("NoOfCopyPaymentReceipt")
+                NoOfCopySalesOrder_NumericUpDown.Value = dt_Setting.Rows(0)("NoOfCopySalesOrder")
+            End If
+            dt_Setting = Lobj_DBSetting.GetDataTable("select * from Z_PermissionSetting", False)
+            If dt_Setting.Rows.Count > 0 Then
+                AllowEditCashSales_CheckBox.Checked = dt_Setting.Rows(0)("AllowEditCashSales")
+                AllowEditStockReturn_CheckBox.Checked = dt_Setting.Rows(0)("AllowEditStockReturn")
+                AllowEditSalesOrder_CheckBox.Checked = dt_Setting.Rows(0)("AllowEditSalesOrder")
+            End If
+
+            SysStatus_TSLabel.Text = "Database connected"
+            AddToList("Connected to database " & Lobj_DatabaseConfig.DBName)
+            Lobj_Logger.LogEntry("", str_FunctName, "Connected to database " & Lobj_DatabaseConfig.DBName, TraceEventType.Information)
+            Return True
+        Catch ex As Exception
+            AddToList("Connect to database failed! " & ex.Message)
+            Lobj_Logger.LogException("", str_FunctName, ex)
+            SysStatus_TSLabel.Text = "Database connection failed"
+            Return False
+        End Try
+    End Function
 
     Private Sub DonwloadSettingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DonwloadSettingToolStripMenuItem.Click
         Dim frm As New DownloadSettings_Frm

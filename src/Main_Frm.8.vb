@@ -26,8 +26,6 @@ Imports System.Drawing.Drawing2D
 Partial Public Class Main_Frm
     Inherits System.Windows.Forms.Form
 
-    Private Lobj_DBSetting As BCE.Data.DBSetting
-    Private Lobj_Logger As Logger_Cls
 
     ''' <summary>
     ''' Builds one detail entry per account number in AccNo, shaped by the download settings stored
@@ -53,7 +51,7 @@ Partial Public Class Main_Frm
 
         str_ErrSource = "GetCustomersWithDeviceID"
         str_ErrMsg = "Download Customers"
-        Lobj_Logger.LogEntry("", str_ErrSource, str_ErrMsg, Diagnostics.TraceEventType.Information)
+        Lobj_Logger.LogEntry("", str_ErrSource, str_ErrMsg, System.Diagnostics.TraceEventType.Information)
         AddToList(str_ErrMsg)
 
         Try
@@ -195,7 +193,7 @@ Partial Public Class Main_Frm
             Dim rtrn As New GetCustomerDetailRsp2
             str_ErrMsg = ex.Message
             AddToList(str_ErrMsg)
-            Lobj_Logger.LogEntry("", str_ErrSource, str_ErrMsg, Diagnostics.TraceEventType.Error)
+            Lobj_Logger.LogEntry("", str_ErrSource, str_ErrMsg, System.Diagnostics.TraceEventType.Error)
             Lobj_Logger.LogException("", str_ErrSource, ex)
             rtrn.Message = str_ErrMsg
             listCustomerDetail.Add(rtrn)
