@@ -2,9 +2,9 @@ Imports System.IO
 Imports Microsoft.VisualBasic.Logging
 
 Public Class Logger_Cls
-    Private Lobj_Logger    As Log
+    Private Shared Lobj_Logger    As Log
     Public Sub New()
-        Call SetLoggerParameters()
+        If Lobj_Logger Is Nothing Then Call SetLoggerParameters()
     End Sub
     Public ReadOnly Property Logger() As Log
         Get
