@@ -5,7 +5,9 @@ dotnet build tests/Gateway.Tests.vbproj -nologo -v q || exit 1
 dotnet build stubs/LicenseServer/LicenseServer.vbproj -nologo -v q || exit 1
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all
-unshare -n sh -c "ip link set lo up; xvfb-run -a -s '-screen 0 1280x900x24' mono '$runner' tests/bin/Debug/net48/Gateway.Tests.dll -parallel none -noappdomain -xml tests/bin/results.xml" | tee tests/bin/results.txt
+mkdir -p "/elvaDor Data"
+# The config file lives at the root: each run mounts its own empty copy of that folder over it.
+unshare -n -m sh -c "mount -t tmpfs tmpfs '/elvaDor Data'; ip link set lo up; xvfb-run -a -s '-screen 0 1280x900x24' mono '$runner' tests/bin/Debug/net48/Gateway.Tests.dll -parallel none -noappdomain -xml tests/bin/results.xml" | tee tests/bin/results.txt
 total=$(grep -o 'total="[0-9]*"' tests/bin/results.xml | head -1 | grep -o '[0-9]*')
 failed=$(grep -o 'failed="[0-9]*"' tests/bin/results.xml | head -1 | grep -o '[0-9]*')
 errors=$(grep -o 'errors="[0-9]*"' tests/bin/results.xml | head -1 | grep -o '[0-9]*')
