@@ -39,17 +39,28 @@ Public Class GatewayHost
         Std.Utilities.Serializer.MySerializer_Cls.SerializeIntoFile("/elvaDor Data\GatewayConfig.xml", config)
     End Sub
 
+    ''' <summary>All forms live on one STA thread with a message loop: Mono's X11 driver shares one display
+    ''' connection, and a second UI thread can swallow the first one's window events.</summary>
+    Private Shared Lobj_UI As Control
+
     Public Sub ShowForm()
-        Dim ready As New ManualResetEventSlim
-        Dim ui As New Thread(Sub()
-                                 Form = New Main_Frm
-                                 AddHandler Form.Shown, Sub() ready.Set()
-                                 Application.Run(Form)
-                             End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.IsBackground = True
-        ui.Start()
-        Assert.True(ready.Wait(30000), "the form did not show")
+        If Lobj_UI Is Nothing Then
+            Dim ready As New ManualResetEventSlim
+            Dim ui As New Thread(Sub()
+                                     Lobj_UI = New Control
+                                     Lobj_UI.CreateControl()
+                                     ready.Set()
+                                     Application.Run()
+                                 End Sub)
+            ui.SetApartmentState(ApartmentState.STA)
+            ui.IsBackground = True
+            ui.Start()
+            ready.Wait()
+        End If
+        Lobj_UI.Invoke(Sub()
+                           Form = New Main_Frm
+                           Form.Show()
+                       End Sub)
     End Sub
 
     ''' <summary>Runs an action on the form's thread and returns its result.</summary>
