@@ -78,7 +78,7 @@ CREATE TABLE SO (
   FinalTotal decimal(18,2));
 CREATE TABLE SODTL (
   DtlKey integer PRIMARY KEY, DocKey int, Seq int, ItemCode nvarchar(30), Description nvarchar(100),
-  Qty decimal(18,4), UOM nvarchar(8), UnitPrice decimal(18,4), Discount nvarchar(50), DiscountAmt decimal(18,2),
+  Location nvarchar(8), Qty decimal(18,4), UOM nvarchar(8), UnitPrice decimal(18,4), Discount nvarchar(50), DiscountAmt decimal(18,2),
   FOCQty decimal(18,4), TaxType nvarchar(14), TaxRate decimal(18,2), TaxableAmt decimal(18,2), SubTotal decimal(18,2));
 
 -- Cash sale (PaymentMode 1 cash, 4 other; ReferPaymentDocKey points at its ARPayment).
@@ -91,7 +91,7 @@ CREATE TABLE CS (
   ReferPaymentDocKey int);
 CREATE TABLE CSDTL (
   DtlKey integer PRIMARY KEY, DocKey int, Seq int, ItemCode nvarchar(30), Description nvarchar(100),
-  Qty decimal(18,4), UOM nvarchar(8), UnitPrice decimal(18,4), Discount nvarchar(50), DiscountAmt decimal(18,2),
+  Location nvarchar(8), Qty decimal(18,4), UOM nvarchar(8), UnitPrice decimal(18,4), Discount nvarchar(50), DiscountAmt decimal(18,2),
   FOCQty decimal(18,4), TaxType nvarchar(14), TaxRate decimal(18,2), TaxableAmt decimal(18,2), SubTotal decimal(18,2));
 
 -- Credit note (location per line).
@@ -110,7 +110,7 @@ CREATE TABLE CNDTL (
 -- AR payment (receipt).
 CREATE TABLE ARPayment (
   DocKey integer PRIMARY KEY, DocNo nvarchar(30), DocNo2 nvarchar(30), DocDate datetime,
-  DebtorCode nvarchar(12), Description nvarchar(80), Note nvarchar(4000), PaymentAmt decimal(18,2));
+  DebtorCode nvarchar(12), CurrencyCode nvarchar(5), Description nvarchar(80), Note nvarchar(4000), PaymentAmt decimal(18,2));
 CREATE TABLE ARPaymentDTL (
   DtlKey integer PRIMARY KEY, DocKey int, PaymentMethod nvarchar(30), ChequeNo nvarchar(30),
   PaymentAmt decimal(18,2));
