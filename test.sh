@@ -3,7 +3,11 @@
 cd "$(dirname "$0")" || exit 1
 dotnet build tests/Gateway.Tests.vbproj -nologo -v q || exit 1
 dotnet build stubs/LicenseServer/LicenseServer.vbproj -nologo -v q || exit 1
-runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+# The runner is the test process: it takes the gateway's App.config (the licence service's client endpoint).
+mkdir -p tests/bin/runner
+cp "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')"/xunit.runner.console/2.9.3/tools/net48/* tests/bin/runner/
+cp src/App.config tests/bin/runner/xunit.console.exe.config
+runner=tests/bin/runner/xunit.console.exe
 export MONO_IOMAP=all
 mkdir -p "/elvaDor Data"
 # The config file lives at the root: each run mounts its own empty copy of that folder over it.

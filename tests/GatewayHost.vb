@@ -61,6 +61,8 @@ Public Class GatewayHost
                            Form = New Main_Frm
                            Form.Show()
                        End Sub)
+        ' The form is ready once its delayed start has connected to the book and the listener runs.
+        Call New FrameClient(Port).Dispose()
     End Sub
 
     ''' <summary>Runs an action on the form's thread and returns its result.</summary>
@@ -84,14 +86,18 @@ Public Class GatewayHost
         Return Path.Combine(dir, relative)
     End Function
 
-    ''' <summary>Stops the listener with the form's own Stop, then ends the server's thread.</summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-        OnUI(Sub()
-                 If Form.Stop_Btn.Enabled Then Form.Stop_Btn.PerformClick()
-             End Sub)
-        Thread.Sleep(300)
-        Dim server As Object = GetType(Main_Frm).GetProperty("Lobj_GatewayServer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)
-        If server IsNot Nothing Then CType(server, GatewayServer).Dispose()
+    ''' <summary>Stops the listener and ends the server's thread, so that a form can start again or the run end.</summary>
+    Public Sub StopForm()
+        Dim server As GatewayServer = GetType(Main_Frm).GetProperty("Lobj_GatewayServer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)
+        If server IsNot Nothing Then
+            server.Stop()
+            Thread.Sleep(300)
+            server.Dispose()
+        End If
         OnUI(Sub() Form.Hide())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        StopForm()
     End Sub
 End Class
