@@ -14,5 +14,5 @@ ip netns exec gw mono stubs/LicenseServer/bin/Debug/net48/LicenseServer.exe "$po
 echo "Sample book: server folder $books, database sample, user ADMIN, password ADMIN"
 echo "Licence service stand-in: type 127.0.0.1:$port in the License tab's URL box"
 export MONO_IOMAP=all
-ip netns exec gw xvfb-run -a -s "-screen 0 1280x900x24" mono src/bin/Debug/net48/drabeLia.exe
+ip netns exec gw xvfb-run -a -f /tmp/gw.xauth -s "-screen 0 1280x900x24" sh -c 'echo "Gateway window on display $DISPLAY (XAUTHORITY=/tmp/gw.xauth)"; exec mono src/bin/Debug/net48/drabeLia.exe'
 kill %1 2>/dev/null
