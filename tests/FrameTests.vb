@@ -21,14 +21,6 @@ Public Class FrameTests
         server.Dispose()
     End Sub
 
-    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(15)
-        Do Until condition() OrElse Now > until
-            Thread.Sleep(50)
-        Loop
-        Return condition()
-    End Function
-
     <Fact>
     Public Sub RequestFrameArrivesWholeAlsoInTwoPieces()
         Dim received As New List(Of GatewayServer.Message)
@@ -37,11 +29,11 @@ Public Class FrameTests
             Using client As New FrameClient(20901)
                 Dim frame() As Byte = FrameClient.Encode(11, "{""Version"":""1.2.3""}")
                 client.Send(frame)
-                Assert.True(WaitFor(Function() received.Count = 1))
+                Assert.True(WaitUntil(Function() received.Count = 1))
                 client.Send(frame.Take(9).ToArray())
                 Thread.Sleep(1500)
                 client.Send(frame.Skip(9).ToArray())
-                Assert.True(WaitFor(Function() received.Count = 2))
+                Assert.True(WaitUntil(Function() received.Count = 2))
             End Using
             For Each msg As GatewayServer.Message In received
                 Assert.Equal(GatewayServer.Message.Header.Function_Enum.TestConnection, msg.MsgHeader.Function)
