@@ -73,7 +73,8 @@ Public Class GatewayHost
         Return Path.Combine(dir, relative)
     End Function
 
-    ''' <summary>Stops the listener with the form's own Stop, then ends the server's thread.</summary>
+    ''' <summary>Stops the listener with the form's own Stop, then ends the server's thread and the form's message loop
+    ''' (without closing it, which would end the program): Mono's X11 driver can hang when several UI threads pump.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         OnUI(Sub()
                  If Form.Stop_Btn.Enabled Then Form.Stop_Btn.PerformClick()
@@ -82,5 +83,9 @@ Public Class GatewayHost
         Dim server As Object = GetType(Main_Frm).GetProperty("Lobj_GatewayServer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)
         If server IsNot Nothing Then CType(server, GatewayServer).Dispose()
         OnUI(Sub() Form.Hide())
+        OnUI(Sub()
+                 Form.NotifyIcon1.Visible = False
+                 Application.ExitThread()
+             End Sub)
     End Sub
 End Class
