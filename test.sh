@@ -11,6 +11,7 @@ runner=tests/bin/runner/xunit.console.exe
 export MONO_IOMAP=all
 mkdir -p "/elvaDor Data"
 # The config file lives at the root: each run mounts its own empty copy of that folder over it.
+rm -f tests/bin/results.xml
 unshare -n -m sh -c "mount -t tmpfs tmpfs '/elvaDor Data'; ip link set lo up; xvfb-run -a -s '-screen 0 1280x900x24' mono '$runner' tests/bin/Debug/net48/Gateway.Tests.dll -parallel none -noappdomain -xml tests/bin/results.xml" | tee tests/bin/results.txt
 total=$(grep -o 'total="[0-9]*"' tests/bin/results.xml | head -1 | grep -o '[0-9]*')
 failed=$(grep -o 'failed="[0-9]*"' tests/bin/results.xml | head -1 | grep -o '[0-9]*')
