@@ -155,6 +155,7 @@ Partial Public Class Main_Frm
 
         Try
             DataGridView_License.DataSource = Nothing
+            DataGridView_License.Columns.Clear()
 
             ModuleName = "ShowCompanyLicense"
             MessageStr = "Show Company License "

@@ -103,6 +103,8 @@ Public Class AdminScreenTests
             Assert.Equal(before, String.Join("|", host.Book.GetDataTable("select * from Z_License order by DeviceID").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray))))
             Dim grid As DataGridView = host.Form.DataGridView_License
             Assert.Equal({"DEV-A", "DEV-B"}, host.OnUI(Function() CType(grid.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray()))
+            host.OnUI(Sub() host.Form.Refresh_Btn.PerformClick())
+            Assert.Equal(15, host.OnUI(Function() grid.Columns.Count))
             host.OnUI(Sub()
                           grid.Rows(0).Cells(8).Value = "ADMIN"
                           grid.Rows(0).Cells(9).Value = "HQ"
