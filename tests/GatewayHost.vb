@@ -94,7 +94,10 @@ Public Class GatewayHost
             Thread.Sleep(300)
             server.Dispose()
         End If
-        OnUI(Sub() Form.Hide())
+        OnUI(Sub()
+                 Form.NotifyIcon1.Visible = False
+                 Form.Hide()
+             End Sub)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
