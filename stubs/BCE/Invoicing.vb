@@ -96,13 +96,21 @@ Namespace BCE.AutoCount.Invoicing
         Public Overridable Sub Save()
             CheckCredit()
             DocNo = DocumentNumber.NextDocNo(Lobj_DBSetting, Lstr_Table, Lstr_Prefix)
-            SaveHeader()
-            Dim seq As Integer = 0
-            For Each d As InvoicingDetail In Lobj_Details
-                seq += 1
-                Lobj_DBSetting.Execute("INSERT INTO " & Lstr_Table & "DTL (DocKey, Seq, ItemCode, Description, Location, Qty, UOM, UnitPrice, Discount, DiscountAmt, FOCQty, TaxType, TaxRate, TaxableAmt, SubTotal) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)",
-                                       DocKey, seq, d.ItemCode, d.Description, d.Location, d.Qty, d.UOM, d.UnitPrice, d.Discount, d.DiscountAmt, d.FOCQty, d.TaxType, d.TaxRate, d.TaxableAmt, d.SubTotal)
-            Next
+            Try
+                SaveHeader()
+                Dim seq As Integer = 0
+                For Each d As InvoicingDetail In Lobj_Details
+                    seq += 1
+                    Lobj_DBSetting.Execute("INSERT INTO " & Lstr_Table & "DTL (DocKey, Seq, ItemCode, Description, Location, Qty, UOM, UnitPrice, Discount, DiscountAmt, FOCQty, TaxType, TaxRate, TaxableAmt, SubTotal) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)",
+                                           DocKey, seq, d.ItemCode, d.Description, d.Location, d.Qty, d.UOM, d.UnitPrice, d.Discount, d.DiscountAmt, d.FOCQty, d.TaxType, d.TaxRate, d.TaxableAmt, d.SubTotal)
+                Next
+            Catch
+                ' A document is saved whole or not at all.
+                Lobj_DBSetting.Execute("DELETE FROM " & Lstr_Table & "DTL WHERE DocKey = ?", DocKey)
+                Lobj_DBSetting.Execute("DELETE FROM " & Lstr_Table & " WHERE DocKey = ?", DocKey)
+                DocNo = Nothing
+                Throw
+            End Try
         End Sub
 
         Private Sub CheckCredit()
