@@ -21,17 +21,22 @@ Public Class GatewayHost
         "INSERT INTO Z_GatewaySetting VALUES ('127.0.0.1:9', 0, '1.0.0', 0, 'Selling Price');"
 
     Public Sub New(Optional ByVal extraSql As String = SettingRow, Optional ByVal delay As Integer = 1)
-        Directory.CreateDirectory(Folder)
-        Using conn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(Folder, "book.db")), cmd As New Mono.Data.Sqlite.SqliteCommand(File.ReadAllText(RepoFile("stubs/BCE/AccountBook.sql")) & extraSql, conn)
-            conn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-        Book = New BCE.Data.DBSetting(BCE.Data.DBServerType.SQL2000, Folder, "", "", "book")
+        Book = NewBook(Folder, extraSql)
         WriteConfig(New ServerConfig_Cls With {.DBServer = Folder, .DBName = "book", .AcUser = "ADMIN",
             .AcPassword = Std.Utilities.DataProtection.StringProtection_Cls.Encrypt("ADMIN"),
             .ListenIpAddr = "127.0.0.1", .ListenIpPort = Port, .DelayProgram = delay})
         ShowForm()
     End Sub
+
+    ''' <summary>A fresh book "book" in the folder, made from AccountBook.sql plus the test's own rows.</summary>
+    Public Shared Function NewBook(ByVal folder As String, ByVal extraSql As String) As BCE.Data.DBSetting
+        Directory.CreateDirectory(folder)
+        Using conn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(folder, "book.db")), cmd As New Mono.Data.Sqlite.SqliteCommand(File.ReadAllText(RepoFile("stubs/BCE/AccountBook.sql")) & extraSql, conn)
+            conn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        Return New BCE.Data.DBSetting(BCE.Data.DBServerType.SQL2000, folder, "", "", "book")
+    End Function
 
     ''' <summary>The config file where the program reads it: GatewayConfig.xml in "elvaDor Data" at the root.</summary>
     Public Shared Sub WriteConfig(ByVal config As ServerConfig_Cls)
