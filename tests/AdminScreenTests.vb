@@ -127,6 +127,8 @@ Public Class AdminScreenTests
             Register(host, "DEV-D")
             ShowLicenses(host, license)
             Press(host.Form, Sub() host.Form.DeleteToolStripMenuItem.PerformClick())
+            ' The question is answered past the 15 s a kept connection once sat idle before the stand-in dropped it.
+            Threading.Thread.Sleep(15500)
             Assert.Equal("Are You sure want to delete Device ID:DEV-D?", Answer(DialogResult.Yes))
             Assert.Equal("Fail To Delete Device ID:DEV-D", Answer(DialogResult.No))
             Assert.True(WaitUntil(Function() license.Printed("DeleteInServer")))

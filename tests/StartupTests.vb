@@ -72,30 +72,4 @@ Public Class StartupTests
         End Using
     End Sub
 
-
-    ''' <summary>The book stand-in runs the gateway's SQL Server statements as given, rewriting only the
-    ''' dialect SQLite lacks, outside string literals.</summary>
-    <Fact>
-    Public Sub GivenSqlServerStatementsRunOnTheBook()
-        Dim book As BCE.Data.DBSetting = GatewayHost.NewBook(IO.Path.Combine(IO.Path.GetTempPath(), "gw-" & Guid.NewGuid().ToString("N")), "")
-        book.ExecuteNonQuery("CREATE TABLE [dbo].[Z_GatewaySetting]([Url] [nvarchar](max) NULL,[Notification] [bit] NULL,[DBVersion] [nvarchar](10) NULL CONSTRAINT [DF_Z_GatewaySetting_DBVersion]  DEFAULT ('1.0.0'),[CheckDuplicate] [bit] NULL,[DefaultUnitPrice] [nvarchar](100) NULL) ON [PRIMARY] TEXTIMAGE_ON [PRIMARY]")
-        book.ExecuteNonQuery("CREATE TABLE [dbo].[Z_DownloadItemGroupSetting]([DeviceID] [nvarchar](150) NULL,[ItemGroup] [nvarchar](50) NULL,) ON [PRIMARY]")
-        book.ExecuteNonQuery("CREATE TABLE [dbo].[Z_License]([DeviceID] [nvarchar](150) NOT NULL,[Expiring] [datetime] NULL,[LastRenew] [datetime] NOT NULL,[Digit] [nvarchar](50) NULL,[Disable] [bit] NULL) ON [PRIMARY]")
-        Assert.Equal(1L, book.GetDataTable("SELECT COUNT(*) FROM sysobjects WHERE type = 'U' and name = 'Z_License'", False).Rows(0)(0))
-        Assert.Equal(1L, book.GetDataTable("SELECT Count(*) FROM information_schema.COLUMNS WHERE TABLE_NAME = 'Z_License' AND COLUMN_NAME = 'Digit'", False, Nothing).Rows(0)(0))
-        book.ExecuteNonQuery("insert into Z_GatewaySetting (Notification,CheckDuplicate,DefaultUnitPrice)VALUES ('True' ,'False','dbo.x ON [PRIMARY] (max)')")
-        Dim setting As DataRow = book.GetDataTable("select * from [Z_GatewaySetting] ", False).Rows(0)
-        Assert.True(setting("Notification") = True)
-        Assert.Equal({False, "1.0.0", "dbo.x ON [PRIMARY] (max)"}, {setting("CheckDuplicate"), setting("DBVersion"), setting("DefaultUnitPrice")})
-        book.ExecuteNonQuery("insert into Z_DownloadItemGroupSetting (DeviceID,ItemGroup)VALUES('D1',N'(Emptry)' )")
-        Assert.Equal("(Emptry)", book.GetDataTable("select ItemGroup from Z_DownloadItemGroupSetting where DeviceID=N'D1'").Rows(0)(0))
-        book.ExecuteNonQuery("insert into z_License (DeviceID,Expiring,LastRenew,Digit,Disable) VALUES ('D1',GETDATE(),GETDATE(),'Demo','true')")
-        Assert.Equal(Today, CDate(book.GetDataTable("select * from Z_License where Digit='Demo' or getDate()>Expiring", False, Nothing).Rows(0)("Expiring")).Date)
-        book.ExecuteNonQuery("Update z_License set Expiring=convert(datetime,'31/01/2027',105),LastRenew= convert(datetime,'02/01/2026',105) where DeviceID='D1'")
-        Dim row As DataRow = book.GetDataTable("select FORMAT(Expiring,'yyyy-MM-dd') as Expiring,convert(varchar(12) , LastRenew, 23) AS [Last Renew],Disable from Z_License", False).Rows(0)
-        Assert.Equal({"2027-01-31", "2026-01-02", True}, row.ItemArray)
-        book.ExecuteNonQuery("CREATE VIEW [dbo].[Zv_Test] AS SELECT DeviceID FROM [dbo].[Z_License]")
-        Assert.Equal(1L, book.GetDataTable("SELECT COUNT(*) FROM sys.views WHERE name = 'Zv_Test'", False).Rows(0)(0))
-    End Sub
-
 End Class

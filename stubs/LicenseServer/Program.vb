@@ -47,6 +47,8 @@ Module Program
 
     Sub Handle(ctx As HttpListenerContext)
         Dim req = ctx.Request
+        ' Each answer ends its connection, so the client never reuses one that the listener may drop when idle.
+        ctx.Response.KeepAlive = False
         If req.HttpMethod <> "POST" Then
             Console.WriteLine(req.HttpMethod & " " & req.Url.AbsolutePath & " -> 405")
             ctx.Response.StatusCode = 405
