@@ -52,6 +52,8 @@ Public Class GatewayHost
         If Lobj_UI Is Nothing Then
             Dim ready As New ManualResetEventSlim
             Dim ui As New Thread(Sub()
+                                     ' The program's start (My.Application, as its Main makes it) comes before the first control.
+                                     Dim start As Object = Global.drabeLia.My.MyProject.Application
                                      Lobj_UI = New Control
                                      Lobj_UI.CreateControl()
                                      ready.Set()

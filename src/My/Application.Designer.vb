@@ -9,6 +9,9 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Public Sub New()
             MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            ' No WindowsFormsSynchronizationContext on the window's thread: Mono's WCF client may post the end of a
+            ' synchronous licence call there, while that thread waits in the call, so the call would wait out its timeout.
+            Global.System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
             Me.IsSingleInstance = False
             Me.EnableVisualStyles = True
             Me.SaveMySettingsOnExit = True
