@@ -159,7 +159,7 @@ Partial Public Class GatewayServer
 
                     If Now < dt_NextCheck Then Continue Do
 
-                    If Lsck_Client IsNot Nothing AndAlso Lsck_Client.Available >= 4 Then
+                    If Lsck_Client IsNot Nothing AndAlso Lsck_Client.Available > 0 Then
 
                         'We detect some read data at the socket.
                         ReDim byt_Data(Lsck_Client.Available - 1)

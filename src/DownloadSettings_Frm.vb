@@ -97,7 +97,9 @@ Public Class DownloadSettings_Frm
                 Next
             End If
         Catch ex As Exception
-
+            ' Saving what was only partly loaded would overwrite the stored setting.
+            Save_Btn.Enabled = False
+            MessageBox.Show("Fail To load setting" & vbCrLf & ex.Message, "Message")
         End Try
     End Sub
     Private Sub Cancel_Btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Btn.Click
@@ -107,18 +109,18 @@ Public Class DownloadSettings_Frm
     Private Sub Save_Btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Save_Btn.Click
         Dim int_Result As Integer = 0
         Lobj_DBSetting.ExecuteNonQuery("Delete from Z_DownloadSetting where DeviceId='" & SQLString(str_DeviceId) & "'")
-        Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & SQLString(str_DeviceId) & "','" & CBool(Outstanding_CheckBox.Checked) & "', '" & CBool(Aging_CheckBox.Checked) & "',1 )")
+        int_Result = Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & SQLString(str_DeviceId) & "','" & CBool(Outstanding_CheckBox.Checked) & "', '" & CBool(Aging_CheckBox.Checked) & "',1 )")
         Lobj_DBSetting.ExecuteNonQuery("Delete from Z_DownloadItemTypeSetting where DeviceId='" & SQLString(str_DeviceId) & "'")
         For Each Ltmp_ItemTypeReturn In ItemType_CheckedListBox.CheckedItems
-            int_Result = Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadItemTypeSetting (DeviceID,ItemType)VALUES('" & SQLString(str_DeviceId) & "', N'" & SQLString(Ltmp_ItemTypeReturn.ToString) & "' )")
+            int_Result = Math.Min(int_Result, Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadItemTypeSetting (DeviceID,ItemType)VALUES('" & SQLString(str_DeviceId) & "', N'" & SQLString(Ltmp_ItemTypeReturn.ToString) & "' )"))
         Next
         Lobj_DBSetting.ExecuteNonQuery("Delete from Z_DownloadItemGroupSetting where DeviceId='" & SQLString(str_DeviceId) & "'")
         For Each Ltmp_ItemGroupReturn In ItemGroup_CheckedListBox.CheckedItems
-            int_Result = Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadItemGroupSetting (DeviceID,ItemGroup)VALUES('" & SQLString(str_DeviceId) & "',N'" & SQLString(Ltmp_ItemGroupReturn.ToString) & "' )")
+            int_Result = Math.Min(int_Result, Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadItemGroupSetting (DeviceID,ItemGroup)VALUES('" & SQLString(str_DeviceId) & "',N'" & SQLString(Ltmp_ItemGroupReturn.ToString) & "' )"))
         Next
         Lobj_DBSetting.ExecuteNonQuery("Delete from Z_DownloadCustomerTypeSetting where DeviceId='" & SQLString(str_DeviceId) & "'")
         For Each Ltmp_CustomerTypeReturn In CustomerType_CheckedListBox.CheckedItems
-            int_Result = Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadCustomerTypeSetting (DeviceID,CustomerType)VALUES('" & SQLString(str_DeviceId) & "',N'" & SQLString(Ltmp_CustomerTypeReturn.ToString) & "' )")
+            int_Result = Math.Min(int_Result, Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadCustomerTypeSetting (DeviceID,CustomerType)VALUES('" & SQLString(str_DeviceId) & "',N'" & SQLString(Ltmp_CustomerTypeReturn.ToString) & "' )"))
         Next
         If int_Result > 0 Then
             MessageBox.Show("Successfully save setting", "Message")

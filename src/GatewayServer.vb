@@ -170,7 +170,7 @@ Partial Public Class GatewayServer
 
                     StartListen()
 
-                    If Ldic_Clients.Count < Lint_MaxConn Then
+                    If Lsck_Listen IsNot Nothing AndAlso Ldic_Clients.Count < Lint_MaxConn Then
 
                         Try
 
@@ -306,7 +306,11 @@ Partial Public Class GatewayServer
         If Not Me.disposedValue Then
 
             If disposing Then
-
+                ' Closing the listener ends a blocked Accept, so the main loop can see Lboo_Stop.
+                [Stop]()
+                For Each obj_Handler As ClientHandler In Ldic_Clients.Values.ToArray
+                    obj_Handler.Stop()
+                Next
             End If
 
             Lboo_Stop = True

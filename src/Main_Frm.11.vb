@@ -266,6 +266,7 @@ Partial Public Class Main_Frm
         Dim _fun As String = "SavePhoneInfo"
         Dim _Internal As String = "Save Data"
         Dim _Result As Integer = 0
+        Dim _Failed As Boolean = False
         Dim Dt_Data As DataTable
 
         Try
@@ -280,6 +281,7 @@ Partial Public Class Main_Frm
                 Else
                     _Result = Lobj_DBSetting.ExecuteNonQuery("insert into Z_GatewaySetting (Url)VALUES ('" & SQLString(Me.URL_TextBox.Text) & "' )")
                 End If
+                If _Result = 0 Then _Failed = True
             End If
 
             If DataGridView_License.Rows.Count > 0 Then
@@ -291,13 +293,13 @@ Partial Public Class Main_Frm
                     _Result = Lobj_DBSetting.ExecuteNonQuery("Update Z_License set Agent='" & SQLString(Convert.ToString(DataGridView_License.Rows(a).Cells(8).Value)) & "',Location='" & SQLString(Convert.ToString(DataGridView_License.Rows(a).Cells(9).Value)) & _
                                                              "',Disable='" & DataGridView_License.Rows(a).Cells(10).Value & "',AllowCashSales='" & DataGridView_License.Rows(a).Cells(11).Value & "',AllowCreditSales='" & DataGridView_License.Rows(a).Cells(12).Value & _
                                                              "',AllowCSNegativeQty='" & DataGridView_License.Rows(a).Cells(13).Value & "',ResetPassword='" & DataGridView_License.Rows(a).Cells(14).Value & "' where DeviceID='" & SQLString(Convert.ToString(DataGridView_License.Rows(a).Cells(0).Value)) & "'")
+                    If _Result = 0 Then _Failed = True
                 Next
             End If
 
-            ' _Result holds only the last statement's row count, so the message reflects the last
-            ' grid row, or the URL when the grid is empty. With no URL and no rows it reports
+            ' Success needs every statement to change a row. With no URL and no rows it reports
             ' failure.
-            If _Result > 0 Then
+            If _Result > 0 AndAlso Not _Failed Then
                 MessageBox.Show("Successfully save data", "Message")
             Else
                 MessageBox.Show("Unable save data", "Message")

@@ -14,7 +14,7 @@ Partial Public Class Main_Frm
     ''' Creates each gateway table that is missing, in a fixed order, and seeds the single-row
     ''' settings tables when they are created. When a creation cannot be confirmed, the function
     ''' exits with False, the Boolean default, and the later tables are skipped. An exception is
-    ''' logged and the function still returns True.
+    ''' logged and the function returns False.
     ''' </summary>
     Private Function CheckGatewayTables() As Boolean
         Dim strSQL As String = ""
@@ -337,6 +337,7 @@ Partial Public Class Main_Frm
 
         Catch ex As Exception
             Lobj_Logger.LogException("", "CheckGatewayTables()", ex)
+            Return False
         End Try
 
         Return True
@@ -544,6 +545,7 @@ Partial Public Class Main_Frm
 
         Catch ex As Exception
             Lobj_Logger.LogException("", "CheckGatewayTables()", ex)
+            Return False
         End Try
 
         Return True
@@ -600,6 +602,7 @@ Partial Public Class Main_Frm
 
         Catch ex As Exception
             Lobj_Logger.LogException("", "CheckGatewayTablesColumn()", ex)
+            Return False
         End Try
 
         Return True

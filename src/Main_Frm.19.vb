@@ -26,8 +26,8 @@ Partial Public Class Main_Frm
     End Sub
 
     ''' <summary>
-    ''' Adds Z_License.AllowCSNegativeQty when it is missing. Returns False only when the column is
-    ''' still absent after the ALTER. Any exception is logged and the method still returns True.
+    ''' Adds Z_License.AllowCSNegativeQty when it is missing. Returns False when the column is still
+    ''' absent after the ALTER, or when an exception was logged.
     ''' </summary>
     Private Function CheckGatewayTablesAllowCSNegativeQtyColumn() As Boolean
         Try
@@ -68,6 +68,7 @@ Partial Public Class Main_Frm
             End If
         Catch ex As Exception
             Lobj_Logger.LogException("", "CheckGatewayTablesAllowCSNegativeQtyColumn()", ex)
+            Return (False)
         End Try
         Return (True)
     End Function
@@ -107,6 +108,7 @@ Partial Public Class Main_Frm
             End If
         Catch ex As Exception
             Lobj_Logger.LogException("", "CheckGatewayTablesResetPasswordColumn()", ex)
+            Return (False)
         End Try
         Return (True)
     End Function
@@ -241,7 +243,7 @@ Partial Public Class Main_Frm
                 Lobj_DBSetting.ExecuteNonQuery("Update Z_License set IsDeleted=1 where DeviceID='" & LineDeviceId.Replace("'", "''") & "'")
             Else
                 MessageBox.Show("Fail To Delete Device ID:" & DataGridView_License.SelectedRows.Item(0).Cells.Item(0).Value.ToString,
-                                           Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Hand)
+                                           Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Hand)
             End If
             Me.DataGridView_License.ClearSelection()
 

@@ -36,10 +36,10 @@ Partial Public Class Main_Frm
                     Dim LdtbItemGRP As DataTable = Lobj_DBSetting.GetDataTable("select * from Z_DownloadItemGroupSetting where DeviceId='" & SQLString(str_DeviceID) & "'")
                     Dim LstrItemGRP As String = ""
                     For Each LdrowItemGRP As DataRow In LdtbItemGRP.Rows
-                        ' "(Emptry)" marks the empty group. It is rewritten to '' so that the null
-                        ' check further down can find it in the joined list.
+                        ' "(Emptry)" marks the empty group. It is rewritten to the empty text, whose
+                        ' literal N'' the null check further down finds in the joined list.
                         If LdrowItemGRP("ItemGroup") = "(Emptry)" Then
-                            LdrowItemGRP("ItemGroup") = "''"
+                            LdrowItemGRP("ItemGroup") = ""
                         End If
                         ' Builds a comma list of Unicode literals for an IN clause. For example,
                         ' groups A and B give N'A',N'B'.
@@ -53,7 +53,7 @@ Partial Public Class Main_Frm
                     Dim LstrItemType As String = ""
                     For Each LdrowItemType As DataRow In LdtbItemType.Rows
                         If LdrowItemType("ItemType") = "(Emptry)" Then
-                            LdrowItemType("ItemType") = "''"
+                            LdrowItemType("ItemType") = ""
                         End If
                         If LstrItemType = "" Then
                             LstrItemType = "N'" & SQLString(LdrowItemType("ItemType")) & "'"
@@ -70,17 +70,21 @@ Partial Public Class Main_Frm
                     ElseIf LstrItemGRP = "" And LstrItemType <> "" Then
                         LstrSQL = "select * from Item where isactive='T' and ItemType in (" & LstrItemType & ")"
                     ElseIf LstrItemGRP <> "" And LstrItemType <> "" Then
-                        LstrSQL = "select * from Item where isactive='T' and (ItemGroup in (" & LstrItemGRP & ") or ItemType in(" & LstrItemType & "))"
+                        LstrSQL = "select * from Item where isactive='T' and (ItemGroup in (" & LstrItemGRP & ") or ItemType in (" & LstrItemType & "))"
                     End If
 
                     ' When the empty group was chosen, items whose ItemGroup is null are also
-                    ' wanted, since they do not match ''.
+                    ' wanted, since they do not match ''. The null check joins the IN list inside
+                    ' the isactive condition.
                     If LstrItemGRP.Contains("''") Then
-                        LstrSQL = LstrSQL & "or ItemGroup is null "
+                        LstrSQL = LstrSQL.Replace("ItemGroup in (" & LstrItemGRP & ")", "(ItemGroup in (" & LstrItemGRP & ") or ItemGroup is null)")
                     End If
                     If LstrItemType.Contains("''") Then
-                        LstrSQL = LstrSQL & "or ItemType is null "
+                        LstrSQL = LstrSQL.Replace("ItemType in (" & LstrItemType & ")", "(ItemType in (" & LstrItemType & ") or ItemType is null)")
                     End If
+                Else
+                    ' A settings row without HasDownloadSetting filters nothing, as no row does.
+                    LstrSQL = "select * from Item where isactive='T'"
                 End If
 
             Else

@@ -233,7 +233,7 @@ Partial Public Class Main_Frm
             ' A missing, null or blank Agent on the license means no agent filter, and the device
             ' gets customers of all sales agents.
             If dt_Agent.Rows.Count > 0 AndAlso IsDBNull(dt_Agent.Rows(0)("Agent")) = False AndAlso dt_Agent.Rows(0)("Agent") <> "" Then
-                str_Agent = SQLString(dt_Agent.Rows(0)("Agent"))
+                str_Agent = dt_Agent.Rows(0)("Agent")
                 Lobj_Logger.LogEntry("", str_Method, "Filter Customer belong Agent:" & SQLString(str_Agent), TraceEventType.Information)
             Else
                 str_Agent = ""
@@ -251,10 +251,11 @@ Partial Public Class Main_Frm
                     Dim str_Filterr As String = ""
                     For Each r As DataRow In dt_CustomerDownload.Rows
                         ' "(Emptry)" is the stored marker for a blank customer type, spelled as it
-                        ' stands in the setting table. It is swapped for a quoted empty string,
-                        ' which edits only the in-memory row; nothing is written back.
+                        ' stands in the setting table. It is swapped for the empty text, whose
+                        ' literal '' the list then holds; this edits only the in-memory row and
+                        ' nothing is written back.
                         If r("CustomerType") = "(Emptry)" Then
-                            r("CustomerType") = "''"
+                            r("CustomerType") = ""
                         End If
                         If str_Filterr = "" Then
                             str_Filterr = "'" & SQLString(r("CustomerType")) & "'"
@@ -289,6 +290,13 @@ Partial Public Class Main_Frm
                                 dt_getData = dt.Select("(Outstanding>0 or IsActive='T') and DebtorType in (" & str_Filterr & ")")
                             End If
                         End If
+                    End If
+                Else
+                    ' A settings row without HasDownloadSetting applies just the agent rule, as no row does.
+                    If str_Agent <> "" Then
+                        dt_getData = dt.Select("(Outstanding>0 or IsActive='T') and SalesAgent='" & SQLString(str_Agent) & "' ")
+                    Else
+                        dt_getData = dt.Select("Outstanding>0 or IsActive='T'")
                     End If
                 End If
             Else

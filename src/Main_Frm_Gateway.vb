@@ -433,7 +433,7 @@ Partial Public Class Main_Frm
                 End If
             Catch ex1 As Exception
                 Lobj_Logger.LogEntry("", "Delete Cash Sales", ex1.ToString, TraceEventType.Error)
-                Lobj_Logger.LogException("", Ls_ProcessName, ex)
+                Lobj_Logger.LogException("", Ls_ProcessName, ex1)
 
             End Try
 

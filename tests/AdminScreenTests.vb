@@ -130,7 +130,7 @@ Public Class AdminScreenTests
             ' The question is answered past the 15 s a kept connection once sat idle before the stand-in dropped it.
             Threading.Thread.Sleep(15500)
             Assert.Equal("Are You sure want to delete Device ID:DEV-D?", Answer(DialogResult.Yes))
-            Assert.Equal("Fail To Delete Device ID:DEV-D", Answer(DialogResult.No))
+            Assert.Equal("Fail To Delete Device ID:DEV-D", Answer())
             Assert.True(WaitUntil(Function() license.Printed("DeleteInServer")))
             Assert.False(host.Book.GetDataTable("select IsDeleted from Z_License where DeviceID='DEV-D'").Rows(0)(0))
         End Using

@@ -34,6 +34,11 @@ Public Class FrameTests
                 Thread.Sleep(1500)
                 client.Send(frame.Skip(9).ToArray())
                 Assert.True(WaitUntil(Function() received.Count = 2))
+                ' The last bytes of a frame alone in their segment.
+                client.Send(frame.Take(frame.Length - 2).ToArray())
+                Thread.Sleep(1500)
+                client.Send(frame.Skip(frame.Length - 2).ToArray())
+                Assert.True(WaitUntil(Function() received.Count = 3))
             End Using
             For Each msg As GatewayServer.Message In received
                 Assert.Equal(GatewayServer.Message.Header.Function_Enum.TestConnection, msg.MsgHeader.Function)
@@ -57,6 +62,18 @@ Public Class FrameTests
         Finally
             StopServer(server)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub DisposeClosesListenerAndClients()
+        Dim server As GatewayServer = StartServer(20903, New List(Of GatewayServer.Message))
+        Using client As New FrameClient(20903)
+            Assert.True(WaitUntil(Function() server.GetClient(1) IsNot Nothing))
+            client.Socket.ReceiveTimeout = 5000
+            server.Dispose()
+            Assert.Throws(Of Net.Sockets.SocketException)(Sub() Call New Net.Sockets.TcpClient("127.0.0.1", 20903).Close())
+            Assert.Equal("the gateway closed the connection", Assert.Throws(Of IO.IOException)(Sub() client.Receive()).Message)
+        End Using
     End Sub
 
     <Theory>

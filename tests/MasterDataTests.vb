@@ -91,17 +91,18 @@ Public Class MasterDataTests
 
     <Fact>
     Public Sub ItemListFiltersByGroupOrTypeAndEmptryMeansBlank()
-        Using host As New GatewayHost(GatewayHost.SettingRow & "INSERT INTO Item (ItemCode, ItemGroup, ItemType, IsActive) VALUES ('WATER', 'DRINK', 'SERVICE', 'T'), ('CAKE', 'FOOD', NULL, 'T');"), client As FrameClient = host.Connect()
-            For Each device As String In {"DRINKS", "BLANKGROUP", "TRADING", "DRINK-OR-BLANKTYPE"}
+        Using host As New GatewayHost(GatewayHost.SettingRow & "INSERT INTO Item (ItemCode, ItemGroup, ItemType, IsActive) VALUES ('WATER', 'DRINK', 'SERVICE', 'T'), ('CAKE', 'FOOD', NULL, 'T'), ('GONE', NULL, NULL, 'F'), ('ICE', '', 'TRADING', 'T');"), client As FrameClient = host.Connect()
+            For Each device As String In {"DRINKS", "BLANKGROUP", "TRADING", "DRINK-OR-BLANKTYPE", "SETTING-OFF"}
                 Enable(host, client, device)
-                host.Book.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & device & "','True', 'True',1 )")
+                host.Book.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & device & "','True', 'True'," & If(device = "SETTING-OFF", 0, 1) & " )")
             Next
             host.Book.ExecuteNonQuery("insert into Z_DownloadItemGroupSetting (DeviceID,ItemGroup) VALUES ('DRINKS',N'DRINK'), ('BLANKGROUP',N'(Emptry)'), ('DRINK-OR-BLANKTYPE',N'DRINK')")
             host.Book.ExecuteNonQuery("insert into Z_DownloadItemTypeSetting (DeviceID,ItemType) VALUES ('TRADING',N'TRADING'), ('DRINK-OR-BLANKTYPE',N'(Emptry)')")
             Assert.Equal({"COKE", "WATER"}, ItemList(client, "DRINKS"))
-            Assert.Equal({"SERVICE"}, ItemList(client, "BLANKGROUP"))
-            Assert.Equal({"BREAD", "COKE"}, ItemList(client, "TRADING"))
+            Assert.Equal({"ICE", "SERVICE"}, ItemList(client, "BLANKGROUP"))
+            Assert.Equal({"BREAD", "COKE", "ICE"}, ItemList(client, "TRADING"))
             Assert.Equal({"CAKE", "COKE", "SERVICE", "WATER"}, ItemList(client, "DRINK-OR-BLANKTYPE"))
+            Assert.Equal({"BREAD", "CAKE", "COKE", "ICE", "SERVICE", "WATER"}, ItemList(client, "SETTING-OFF"))
         End Using
     End Sub
 
@@ -121,14 +122,19 @@ Public Class MasterDataTests
             Enable(host, client, "ANN-ALL", agent:="ANN")
             Enable(host, client, "RETAIL")
             Enable(host, client, "ANN-BLANK", agent:="ANN")
+            Enable(host, client, "ONEIL-BLANK", agent:="O''NEIL")
+            Enable(host, client, "SETTING-OFF")
             host.Book.ExecuteNonQuery("update Debtor set IsActive='T' where AccNo='400-D001'")
-            For Each device As String In {"RETAIL", "ANN-BLANK"}
-                host.Book.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & device & "','True', 'True',1 )")
+            host.Book.ExecuteNonQuery("INSERT INTO Debtor (AccNo, CompanyName, DebtorType, SalesAgent, IsActive) VALUES ('400-F001', 'Foxy', '', 'O''NEIL', 'T')")
+            For Each device As String In {"RETAIL", "ANN-BLANK", "ONEIL-BLANK", "SETTING-OFF"}
+                host.Book.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & device & "','True', 'True'," & If(device = "SETTING-OFF", 0, 1) & " )")
             Next
-            host.Book.ExecuteNonQuery("insert into Z_DownloadCustomerTypeSetting (DeviceID,CustomerType) VALUES ('RETAIL',N'RETAIL'), ('ANN-BLANK',N'(Emptry)')")
+            host.Book.ExecuteNonQuery("insert into Z_DownloadCustomerTypeSetting (DeviceID,CustomerType) VALUES ('RETAIL',N'RETAIL'), ('ANN-BLANK',N'(Emptry)'), ('ONEIL-BLANK',N'(Emptry)')")
             Assert.Equal({"400-C001", "400-D001"}, CustomerList(client, "ANN-ALL"))
             Assert.Equal({"300-A001", "400-C001", "400-E001"}, CustomerList(client, "RETAIL"))
             Assert.Equal({"400-D001"}, CustomerList(client, "ANN-BLANK"))
+            Assert.Equal({"400-F001"}, CustomerList(client, "ONEIL-BLANK"))
+            Assert.Equal({"300-A001", "300-B001", "400-C001", "400-D001", "400-E001", "400-F001"}, CustomerList(client, "SETTING-OFF"))
         End Using
     End Sub
 

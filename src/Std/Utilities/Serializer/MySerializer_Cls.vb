@@ -12,7 +12,7 @@ Namespace Std.Utilities.Serializer
             Try
                 Dim str_Dir As String = IO.Path.GetDirectoryName(str_FileName)
 
-                If Not IO.Directory.Exists(str_FileName) Then IO.Directory.CreateDirectory(str_Dir)
+                If str_Dir <> "" AndAlso Not IO.Directory.Exists(str_Dir) Then IO.Directory.CreateDirectory(str_Dir)
 
                 ' XmlSerializer needs a public type with a parameterless constructor and writes
                 ' only public fields and properties.
@@ -71,8 +71,8 @@ Namespace Std.Utilities.Serializer
                         .Read(bytes, 0, bytes.Length)
                         .Close()
                         .Dispose()
-                        ' Decoded as ASCII, so any non-ASCII character in the XML becomes '?'.
-                        Return Encoding.ASCII.GetChars(bytes)
+                        ' Decoded as UTF-8, the encoding the XML is written in.
+                        Return Encoding.UTF8.GetChars(bytes)
                     End If
                 End With
             Catch ex As Exception
@@ -98,8 +98,8 @@ Namespace Std.Utilities.Serializer
                 ' is returned.
                 With New FileStream(str_TempFile, FileMode.Append)
                     If .Length = 0 Then
-                        ' Encoded as ASCII to match SerializeToCharArray.
-                        Dim bytes() As Byte = Encoding.ASCII.GetBytes(chr_Source)
+                        ' Encoded as UTF-8 to match SerializeToCharArray.
+                        Dim bytes() As Byte = Encoding.UTF8.GetBytes(chr_Source)
                         .Write(bytes, 0, bytes.Length)
                         .Flush()
                         ' The stream must be closed before DeserializeFromFile reopens the same
