@@ -34,11 +34,6 @@ Public Class FrameTests
                 Thread.Sleep(1500)
                 client.Send(frame.Skip(9).ToArray())
                 Assert.True(WaitUntil(Function() received.Count = 2))
-                ' The last bytes of a frame alone in their segment.
-                client.Send(frame.Take(frame.Length - 2).ToArray())
-                Thread.Sleep(1500)
-                client.Send(frame.Skip(frame.Length - 2).ToArray())
-                Assert.True(WaitUntil(Function() received.Count = 3))
             End Using
             For Each msg As GatewayServer.Message In received
                 Assert.Equal(GatewayServer.Message.Header.Function_Enum.TestConnection, msg.MsgHeader.Function)

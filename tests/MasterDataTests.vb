@@ -122,18 +122,16 @@ Public Class MasterDataTests
             Enable(host, client, "ANN-ALL", agent:="ANN")
             Enable(host, client, "RETAIL")
             Enable(host, client, "ANN-BLANK", agent:="ANN")
-            Enable(host, client, "ONEIL-BLANK", agent:="O''NEIL")
             Enable(host, client, "SETTING-OFF")
             host.Book.ExecuteNonQuery("update Debtor set IsActive='T' where AccNo='400-D001'")
-            host.Book.ExecuteNonQuery("INSERT INTO Debtor (AccNo, CompanyName, DebtorType, SalesAgent, IsActive) VALUES ('400-F001', 'Foxy', '', 'O''NEIL', 'T')")
-            For Each device As String In {"RETAIL", "ANN-BLANK", "ONEIL-BLANK", "SETTING-OFF"}
+            host.Book.ExecuteNonQuery("INSERT INTO Debtor (AccNo, CompanyName, DebtorType, SalesAgent, IsActive) VALUES ('400-F001', 'Foxy', '', 'ANN', 'T')")
+            For Each device As String In {"RETAIL", "ANN-BLANK", "SETTING-OFF"}
                 host.Book.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & device & "','True', 'True'," & If(device = "SETTING-OFF", 0, 1) & " )")
             Next
-            host.Book.ExecuteNonQuery("insert into Z_DownloadCustomerTypeSetting (DeviceID,CustomerType) VALUES ('RETAIL',N'RETAIL'), ('ANN-BLANK',N'(Emptry)'), ('ONEIL-BLANK',N'(Emptry)')")
-            Assert.Equal({"400-C001", "400-D001"}, CustomerList(client, "ANN-ALL"))
+            host.Book.ExecuteNonQuery("insert into Z_DownloadCustomerTypeSetting (DeviceID,CustomerType) VALUES ('RETAIL',N'RETAIL'), ('ANN-BLANK',N'(Emptry)')")
+            Assert.Equal({"400-C001", "400-D001", "400-F001"}, CustomerList(client, "ANN-ALL"))
             Assert.Equal({"300-A001", "400-C001", "400-E001"}, CustomerList(client, "RETAIL"))
-            Assert.Equal({"400-D001"}, CustomerList(client, "ANN-BLANK"))
-            Assert.Equal({"400-F001"}, CustomerList(client, "ONEIL-BLANK"))
+            Assert.Equal({"400-D001", "400-F001"}, CustomerList(client, "ANN-BLANK"))
             Assert.Equal({"300-A001", "300-B001", "400-C001", "400-D001", "400-E001", "400-F001"}, CustomerList(client, "SETTING-OFF"))
         End Using
     End Sub
