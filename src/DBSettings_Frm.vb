@@ -19,7 +19,7 @@ Public Class DBSettings_Frm
 
     Private Sub DBSettings_Frm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' This must run before the login fields are filled. Changing the check fires
-        ' CheckBox1_CheckedChanged, which overwrites or clears the user name and password.
+        ' DefaultSA_CheckBox_CheckedChanged, which overwrites or clears the user name and password.
         DefaultSA_CheckBox.Checked = Lobj_DBConfig.DefaultSA
         SqlInstance_CBox.Text = Lobj_DBConfig.DBServer
         UserName_TBox.Text = Lobj_DBConfig.DBUser
@@ -223,7 +223,7 @@ Public Class DBSettings_Frm
     ''' Checking the box fills in and locks the default login. Unchecking it clears both fields, so
     ''' a login loaded from settings is lost by toggling.
     ''' </summary>
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles DefaultSA_CheckBox.CheckedChanged
+    Private Sub DefaultSA_CheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles DefaultSA_CheckBox.CheckedChanged
         If DefaultSA_CheckBox.Checked = True Then
             UserName_TBox.Text = "sa"
             Password_TBox.Text = "<DEFAULT_SA_PASSWORD>"

@@ -160,7 +160,7 @@ Public Class GetItemDetailReq
     Public Filter As String = ""
     Public ItemCode As String = ""
 End Class
-Public Class GeItemDetailRsp
+Public Class GetItemDetailRsp
     Public ItemCode As String = ""
     Public Description As String = ""
     Public Desc2 As String = ""
@@ -207,7 +207,7 @@ Public Class GetItemsDetailRsp
     End Class
 End Class
 
-Public Class GetItemswithDeviceIDReq
+Public Class GetItemsWithDeviceIDReq
     Public Filter As String = ""
     Public DeviceID As String = ""
     Public ItemCodes As New List(Of String)
@@ -237,7 +237,7 @@ Public Class GetItemDetailWithDeviceIDReq
     Public ItemCode As String = ""
     Public DeviceID As String = ""
 End Class
-Public Class GeItemDetailWithDeviceIDRsp
+Public Class GetItemDetailWithDeviceIDRsp
     Public ItemCode As String = ""
     Public Description As String = ""
     Public Desc2 As String = ""

@@ -250,17 +250,17 @@ Partial Public Class Main_Frm
         End If
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+    Private Sub LicenseCheck_Tmr_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LicenseCheck_Tmr.Tick
         Dim str_FunctName As String = ""
         Dim str_LogSummary As String = ""
         Try
-            str_FunctName = "Timer1_Tick"
+            str_FunctName = "LicenseCheck_Tmr_Tick"
             str_LogSummary = "Check Demo or Expiring License"
             Lobj_Logger.LogEntry("", str_FunctName, str_LogSummary, TraceEventType.Information)
             ' The timer is off while the database and version checks run, so a slow check cannot
             ' be overlapped by the next tick. The Finally block always turns it back on, even
             ' after an error.
-            Timer1.Enabled = False
+            LicenseCheck_Tmr.Enabled = False
             Dim str_SQL As String = ""
             Dim int_Count As Integer = 0
 
@@ -279,7 +279,7 @@ Partial Public Class Main_Frm
                 End If
             End If
 
-            str_FunctName = "Timer1_Tick"
+            str_FunctName = "LicenseCheck_Tmr_Tick"
             str_LogSummary = "Check Latest Gateway version"
             Lobj_Logger.LogEntry("", str_FunctName, str_LogSummary, TraceEventType.Information)
             ' The version check runs on every tick, whether or not any licence matched.
@@ -289,7 +289,7 @@ Partial Public Class Main_Frm
             Lobj_Logger.LogEntry("", str_FunctName, str_LogSummary, TraceEventType.Error)
             Lobj_Logger.LogException("", str_FunctName, ex)
         Finally
-            Timer1.Enabled = True
+            LicenseCheck_Tmr.Enabled = True
         End Try
     End Sub
 
@@ -385,7 +385,7 @@ Partial Public Class Main_Frm
         End Try
     End Function
 
-    Private Sub DonwloadSettingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DonwloadSettingToolStripMenuItem.Click
+    Private Sub DownloadSettingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DownloadSettingToolStripMenuItem.Click
         Dim frm As New DownloadSettings_Frm
         Dim DeviceId As String = DataGridView_License.SelectedRows.Item(0).Cells.Item(0).Value.ToString
         frm.str_DeviceId = DeviceId
@@ -402,11 +402,11 @@ Partial Public Class Main_Frm
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub CheckVersion_Btn_Click(sender As Object, e As EventArgs) Handles CheckVersion_Btn.Click
         CheckGatewayLatestVersionFromWebService()
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
+    Private Sub Download_LinkLabel_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles Download_LinkLabel.LinkClicked
         System.Diagnostics.Process.Start("http://updates.example:10088/Downloads/AutoCountGateway/")
     End Sub
 

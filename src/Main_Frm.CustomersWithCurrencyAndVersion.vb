@@ -342,16 +342,16 @@ Partial Public Class Main_Frm
 
     End Sub
 
-    Private Function EncrptyFunction(ByVal str_EncyptWrod As String) As String
+    Private Function EncryptFunction(ByVal str_Text As String) As String
 
 
-        Return StringProtection_Cls.Encrypt(str_EncyptWrod)
+        Return StringProtection_Cls.Encrypt(str_Text)
 
     End Function
 
-    Private Function DecrptyFunction(ByVal str_EncyptWrod As String) As String
+    Private Function DecryptFunction(ByVal str_Text As String) As String
 
-        Return StringProtection_Cls.Decrypt(str_EncyptWrod)
+        Return StringProtection_Cls.Decrypt(str_Text)
 
     End Function
 

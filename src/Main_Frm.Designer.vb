@@ -48,12 +48,12 @@ Partial Class Main_Frm
     Friend WithEvents SysTime_TSLabel As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents LicenseCheck_Tmr As System.Windows.Forms.Timer
     Friend WithEvents Timer_DelayProgram As System.Windows.Forms.Timer
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents NumericUpDown_DelayProgram As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents DonwloadSettingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DownloadSettingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
     Friend WithEvents AllowEditStockReturn_CheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents AllowEditCashSales_CheckBox As System.Windows.Forms.CheckBox
@@ -78,10 +78,10 @@ Partial Class Main_Frm
     Friend WithEvents Label11 As System.Windows.Forms.Label
     Friend WithEvents Latestversion_Lbl As System.Windows.Forms.Label
     Friend WithEvents CurrentVersion_Lbl As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents CheckVersion_Btn As System.Windows.Forms.Button
     Friend WithEvents Note_Lbl As System.Windows.Forms.Label
     Friend WithEvents Label9 As System.Windows.Forms.Label
-    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
+    Friend WithEvents Download_LinkLabel As System.Windows.Forms.LinkLabel
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents LatestVersionNotification_Lbl As System.Windows.Forms.Label
 End Class

@@ -27,11 +27,11 @@ Partial Public Class Main_Frm
 
 #Region "Item"
 
-    Private Function GetItemDetailWithDeviceID(ByVal Str_ItemCode As String, ByVal Str_DeviceID As String) As GeItemDetailRsp
+    Private Function GetItemDetailWithDeviceID(ByVal Str_ItemCode As String, ByVal Str_DeviceID As String) As GetItemDetailRsp
         Dim Str_ErrMsg As String = ""
         Dim str_ItemGroup As String = ""
         Dim str_Method As String = ""
-        Dim Obj_ItemDetailRsp As GeItemDetailRsp = New GeItemDetailRsp
+        Dim Obj_ItemDetailRsp As GetItemDetailRsp = New GetItemDetailRsp
         Dim Str_Sql As String
         Try
             str_Method = "GetItemDetailWithDeviceID"
@@ -59,7 +59,7 @@ Partial Public Class Main_Frm
             ' There is one Details entry per UOM of the item, each with its own barcode, prices
             ' and balance.
             For Each dr As DataRow In dt_ItemUOM.Rows
-                Dim Obj_ItemDetailCls As GeItemDetailRsp.ItemDetail_Cls = New GeItemDetailRsp.ItemDetail_Cls
+                Dim Obj_ItemDetailCls As GetItemDetailRsp.ItemDetail_Cls = New GetItemDetailRsp.ItemDetail_Cls
                 Obj_ItemDetailCls.ItemCode = IIf(IsDBNull(dr("ItemCode")), 0, dr("ItemCode"))
                 Obj_ItemDetailCls.Barcode = IIf(IsDBNull(dr("BarCode")), "", dr("BarCode"))
                 Obj_ItemDetailCls.Price = IIf(IsDBNull(dr("Price")), 0, dr("Price"))
@@ -100,7 +100,7 @@ Partial Public Class Main_Frm
     End Function
 
 
-    Private Function GetItemsWithDeviceID(ByVal str_DeviceID As String, ByVal ItemCodes As List(Of String)) As List(Of GeItemDetailRsp)
+    Private Function GetItemsWithDeviceID(ByVal str_DeviceID As String, ByVal ItemCodes As List(Of String)) As List(Of GetItemDetailRsp)
         Dim str_ErrMsg As String = ""
         Dim str_ItemGroup As String = ""
         Dim str_Method As String = ""
@@ -116,7 +116,7 @@ Partial Public Class Main_Frm
         ' The separator closes one literal and opens the next. With the N'...' wrapper below,
         ' escaped codes A and B give in(N'A',N'B'), and an empty list gives in(N'').
         Str_Filter = String.Join("',N'", ItemCodes.ToArray())
-        Dim List_ItemDetailRsp As List(Of GeItemDetailRsp) = New List(Of GeItemDetailRsp)
+        Dim List_ItemDetailRsp As List(Of GetItemDetailRsp) = New List(Of GetItemDetailRsp)
         Try
             str_Method = "GetItemsWithDeviceID"
             str_ErrMsg = "Download Item"
@@ -128,7 +128,7 @@ Partial Public Class Main_Frm
             ' Codes with no Item row are simply absent from the result rather than reported. The
             ' list holds one entry per item found.
             For Each dr_Item As DataRow In dt_Item.Rows
-                Dim ItemDetailRsp As GeItemDetailRsp = New GeItemDetailRsp
+                Dim ItemDetailRsp As GetItemDetailRsp = New GetItemDetailRsp
                 ItemDetailRsp.ItemCode = dr_Item("ItemCode")
                 ItemDetailRsp.Description = IIf(IsDBNull(dr_Item("Description")), "", dr_Item("Description"))
                 ItemDetailRsp.Desc2 = IIf(IsDBNull(dr_Item("Desc2")), "", dr_Item("Desc2"))
@@ -143,7 +143,7 @@ Partial Public Class Main_Frm
                 str_ItemGroup = dr_Item("ItemCode")
                 Dim dt_ItemUOM As DataTable = Lobj_DBSetting.GetDataTable("select * from ItemUOM where ItemCode=N'" & SQLString(str_ItemGroup) & "' ")
                 For Each dr As DataRow In dt_ItemUOM.Rows
-                    Dim Obj_ItemDetailCls As GeItemDetailRsp.ItemDetail_Cls = New GeItemDetailRsp.ItemDetail_Cls
+                    Dim Obj_ItemDetailCls As GetItemDetailRsp.ItemDetail_Cls = New GetItemDetailRsp.ItemDetail_Cls
                     Obj_ItemDetailCls.ItemCode = IIf(IsDBNull(dr("ItemCode")), "", dr("ItemCode"))
                     Obj_ItemDetailCls.Barcode = IIf(IsDBNull(dr("BarCode")), "", dr("BarCode"))
                     Obj_ItemDetailCls.Price = IIf(IsDBNull(dr("Price")), 0, dr("Price"))
@@ -172,7 +172,7 @@ Partial Public Class Main_Frm
         Catch ex As Exception
             ' On failure the items already built stay in the list, and one more entry holding only
             ' Message is appended. Callers must check Message on every entry, not just the first.
-            Dim Obj_ItemDetailRsp As GeItemDetailRsp = New GeItemDetailRsp
+            Dim Obj_ItemDetailRsp As GetItemDetailRsp = New GetItemDetailRsp
             str_ErrMsg = ex.Message
             AddToList(str_ErrMsg)
             Lobj_Logger.LogEntry("", str_Method, str_ErrMsg, TraceEventType.Error)

@@ -13,7 +13,7 @@ Partial Public Class Main_Frm
 
     Private WithEvents Lobj_GatewayServer As GatewayServer
 
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Main_Frm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         End
     End Sub
 
@@ -21,7 +21,7 @@ Partial Public Class Main_Frm
     ''' While the gateway is running, closing only hides the form to the tray and listeners keep
     ''' working. Once it is stopped, the form really closes.
     ''' </summary>
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Main_Frm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Lboo_Connected = True Then
             e.Cancel = True
             Me.Hide()
@@ -37,7 +37,7 @@ Partial Public Class Main_Frm
         End If
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Main_Frm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim str_HostName As String = System.Net.Dns.GetHostName()
         Dim list_IP As IPAddress() = Dns.GetHostAddresses(str_HostName)
         ' Only IPv4 addresses are offered.
@@ -102,11 +102,11 @@ Partial Public Class Main_Frm
         Me.Show()
     End Sub
 
-    Private Sub Form1_MinimumSizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MinimumSizeChanged
+    Private Sub Main_Frm_MinimumSizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MinimumSizeChanged
         Me.Hide()
     End Sub
 
-    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub Main_Frm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Minimizing hides the form to the tray. Double-clicking the tray icon shows it again.
         If Me.WindowState = FormWindowState.Minimized Then
             Me.Hide()

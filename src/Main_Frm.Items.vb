@@ -122,10 +122,10 @@ Partial Public Class Main_Frm
     ''' Returns one item with all of its ItemUOM rows. If the code is not found, Rows(0) throws. The
     ''' catch then returns an object with empty fields and the exception text in Message.
     ''' </summary>
-    Private Function GetItemDetail(ByVal Str_ItemCode As String) As GeItemDetailRsp
+    Private Function GetItemDetail(ByVal Str_ItemCode As String) As GetItemDetailRsp
         Dim LstrDTE As String = ""
         Dim LstrLogMsg As String = ""
-        Dim LstrRSP As New GeItemDetailRsp
+        Dim LstrRSP As New GetItemDetailRsp
 
         Try
 
@@ -157,7 +157,7 @@ Partial Public Class Main_Frm
             Dim LdtbRSP_DTL As DataTable = Lobj_DBSetting.GetDataTable("select * from ItemUOM where ItemCode='" & SQLString(LstrKey) & "' ")
 
             For Each RowDTL As DataRow In LdtbRSP_DTL.Rows
-                Dim LclsItemUOM As New GeItemDetailRsp.ItemDetail_Cls
+                Dim LclsItemUOM As New GetItemDetailRsp.ItemDetail_Cls
                 LclsItemUOM.ItemCode = IIf(IsDBNull(RowDTL.Item("ItemCode")) = True, 0, RowDTL.Item("ItemCode"))
                 LclsItemUOM.Barcode = IIf(IsDBNull(RowDTL.Item("BarCode")) = True, "", RowDTL.Item("BarCode"))
                 LclsItemUOM.Price = IIf(IsDBNull(RowDTL.Item("Price")) = True, 0, RowDTL.Item("Price"))
@@ -181,7 +181,7 @@ Partial Public Class Main_Frm
     ''' Returns one entry per code found, in the order the database gives them. Unknown codes are
     ''' left out. Duplicate codes still match each item only once.
     ''' </summary>
-    Private Function GetItems(ByVal ItemCodes As List(Of String)) As List(Of GeItemDetailRsp)
+    Private Function GetItems(ByVal ItemCodes As List(Of String)) As List(Of GetItemDetailRsp)
         Dim LstrDTE As String = ""
         Dim LstrLogMsg As String = ""
         Dim Lstr_Item As String = ""
@@ -195,7 +195,7 @@ Partial Public Class Main_Frm
         ' Join with "','" and the outer quotes give, for A and B, in('A','B'). An empty list gives
         ' in(''), which matches only an empty item code.
         Dim List_Item As String = String.Join("','", ItemCodes.ToArray())
-        Dim LstrRSP As New List(Of GeItemDetailRsp)
+        Dim LstrRSP As New List(Of GetItemDetailRsp)
         Try
 
             LstrDTE = "GetItems"
@@ -209,7 +209,7 @@ Partial Public Class Main_Frm
             LdtbRSP = Lobj_DBSetting.GetDataTable(LstrSQL)
 
             For Each drInfo As DataRow In LdtbRSP.Rows
-                Dim LdrRSP As New GeItemDetailRsp()
+                Dim LdrRSP As New GetItemDetailRsp()
 
                 LdrRSP.ItemCode = drInfo.Item("ItemCode")
                 LdrRSP.Description = IIf(IsDBNull(drInfo.Item("Description")) = True, "", drInfo.Item("Description"))
@@ -227,7 +227,7 @@ Partial Public Class Main_Frm
                 Dim LdtbRSP_DTL As DataTable = Lobj_DBSetting.GetDataTable("select * from ItemUOM where ItemCode='" & SQLString(Lstr_Item) & "' ")
 
                 For Each RowDTL As DataRow In LdtbRSP_DTL.Rows
-                    Dim LclsItemUOM As New GeItemDetailRsp.ItemDetail_Cls
+                    Dim LclsItemUOM As New GetItemDetailRsp.ItemDetail_Cls
                     LclsItemUOM.ItemCode = IIf(IsDBNull(RowDTL.Item("ItemCode")) = True, "", RowDTL.Item("ItemCode"))
                     LclsItemUOM.Barcode = IIf(IsDBNull(RowDTL.Item("BarCode")) = True, "", RowDTL.Item("BarCode"))
                     LclsItemUOM.Price = IIf(IsDBNull(RowDTL.Item("Price")) = True, 0, RowDTL.Item("Price"))
@@ -242,7 +242,7 @@ Partial Public Class Main_Frm
         Catch ex As Exception
             ' On failure, one entry with only Message set is appended after the items already
             ' built. Callers must check every entry's Message, not just the first.
-            Dim errRSP As New GeItemDetailRsp()
+            Dim errRSP As New GetItemDetailRsp()
             LstrLogMsg = ex.Message
             AddToList(LstrLogMsg)
             Lobj_Logger.LogEntry("", LstrDTE, LstrLogMsg, Diagnostics.TraceEventType.Error)

@@ -55,12 +55,12 @@ Partial Class Main_Frm
         Me.Btn_SaveSetting = New System.Windows.Forms.Button()
         Me.TabPage_Notification = New System.Windows.Forms.TabPage()
         Me.Label9 = New System.Windows.Forms.Label()
-        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
+        Me.Download_LinkLabel = New System.Windows.Forms.LinkLabel()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.Note_Lbl = New System.Windows.Forms.Label()
         Me.CurrentVersion_Lbl = New System.Windows.Forms.Label()
         Me.Latestversion_Lbl = New System.Windows.Forms.Label()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.CheckVersion_Btn = New System.Windows.Forms.Button()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.Label11 = New System.Windows.Forms.Label()
         Me.Panel1 = New System.Windows.Forms.Panel()
@@ -72,8 +72,8 @@ Partial Class Main_Frm
         Me.NotifyIcon1 = New System.Windows.Forms.NotifyIcon(Me.components)
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.DeleteToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.DonwloadSettingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.DownloadSettingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.LicenseCheck_Tmr = New System.Windows.Forms.Timer(Me.components)
         Me.Timer_DelayProgram = New System.Windows.Forms.Timer(Me.components)
         Me.Panel_Main.SuspendLayout()
         Me.TabControl_imSalesAssist2.SuspendLayout()
@@ -630,12 +630,12 @@ Partial Class Main_Frm
         '
         Me.TabPage_Notification.BackColor = System.Drawing.Color.White
         Me.TabPage_Notification.Controls.Add(Me.Label9)
-        Me.TabPage_Notification.Controls.Add(Me.LinkLabel1)
+        Me.TabPage_Notification.Controls.Add(Me.Download_LinkLabel)
         Me.TabPage_Notification.Controls.Add(Me.Label4)
         Me.TabPage_Notification.Controls.Add(Me.Note_Lbl)
         Me.TabPage_Notification.Controls.Add(Me.CurrentVersion_Lbl)
         Me.TabPage_Notification.Controls.Add(Me.Latestversion_Lbl)
-        Me.TabPage_Notification.Controls.Add(Me.Button1)
+        Me.TabPage_Notification.Controls.Add(Me.CheckVersion_Btn)
         Me.TabPage_Notification.Controls.Add(Me.Label5)
         Me.TabPage_Notification.Controls.Add(Me.Label11)
         Me.TabPage_Notification.ForeColor = System.Drawing.Color.Black
@@ -656,15 +656,15 @@ Partial Class Main_Frm
         Me.Label9.TabIndex = 46
         Me.Label9.Text = "Installer Link:"
         '
-        'LinkLabel1
+        'Download_LinkLabel
         '
-        Me.LinkLabel1.AutoSize = True
-        Me.LinkLabel1.Location = New System.Drawing.Point(156, 91)
-        Me.LinkLabel1.Name = "LinkLabel1"
-        Me.LinkLabel1.Size = New System.Drawing.Size(343, 13)
-        Me.LinkLabel1.TabIndex = 45
-        Me.LinkLabel1.TabStop = True
-        Me.LinkLabel1.Text = "http://keyhost.example:10088/Downloads/AutoCountGateway/"
+        Me.Download_LinkLabel.AutoSize = True
+        Me.Download_LinkLabel.Location = New System.Drawing.Point(156, 91)
+        Me.Download_LinkLabel.Name = "Download_LinkLabel"
+        Me.Download_LinkLabel.Size = New System.Drawing.Size(343, 13)
+        Me.Download_LinkLabel.TabIndex = 45
+        Me.Download_LinkLabel.TabStop = True
+        Me.Download_LinkLabel.Text = "http://keyhost.example:10088/Downloads/AutoCountGateway/"
         '
         'Label4
         '
@@ -704,17 +704,17 @@ Partial Class Main_Frm
         Me.Latestversion_Lbl.Size = New System.Drawing.Size(0, 13)
         Me.Latestversion_Lbl.TabIndex = 41
         '
-        'Button1
+        'CheckVersion_Btn
         '
-        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.Location = New System.Drawing.Point(758, 467)
-        Me.Button1.Margin = New System.Windows.Forms.Padding(2)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(115, 24)
-        Me.Button1.TabIndex = 43
-        Me.Button1.Text = "Check Version"
-        Me.Button1.UseVisualStyleBackColor = True
-        Me.Button1.Visible = False
+        Me.CheckVersion_Btn.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CheckVersion_Btn.Location = New System.Drawing.Point(758, 467)
+        Me.CheckVersion_Btn.Margin = New System.Windows.Forms.Padding(2)
+        Me.CheckVersion_Btn.Name = "CheckVersion_Btn"
+        Me.CheckVersion_Btn.Size = New System.Drawing.Size(115, 24)
+        Me.CheckVersion_Btn.TabIndex = 43
+        Me.CheckVersion_Btn.Text = "Check Version"
+        Me.CheckVersion_Btn.UseVisualStyleBackColor = True
+        Me.CheckVersion_Btn.Visible = False
         '
         'Label5
         '
@@ -797,7 +797,7 @@ Partial Class Main_Frm
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DeleteToolStripMenuItem, Me.DonwloadSettingToolStripMenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DeleteToolStripMenuItem, Me.DownloadSettingToolStripMenuItem})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(169, 48)
         '
@@ -807,16 +807,16 @@ Partial Class Main_Frm
         Me.DeleteToolStripMenuItem.Size = New System.Drawing.Size(168, 22)
         Me.DeleteToolStripMenuItem.Text = "Delete"
         '
-        'DonwloadSettingToolStripMenuItem
+        'DownloadSettingToolStripMenuItem
         '
-        Me.DonwloadSettingToolStripMenuItem.Name = "DonwloadSettingToolStripMenuItem"
-        Me.DonwloadSettingToolStripMenuItem.Size = New System.Drawing.Size(168, 22)
-        Me.DonwloadSettingToolStripMenuItem.Text = "Donwload Setting"
+        Me.DownloadSettingToolStripMenuItem.Name = "DownloadSettingToolStripMenuItem"
+        Me.DownloadSettingToolStripMenuItem.Size = New System.Drawing.Size(168, 22)
+        Me.DownloadSettingToolStripMenuItem.Text = "Donwload Setting"
         '
-        'Timer1
+        'LicenseCheck_Tmr
         '
-        Me.Timer1.Enabled = True
-        Me.Timer1.Interval = 300000
+        Me.LicenseCheck_Tmr.Enabled = True
+        Me.LicenseCheck_Tmr.Interval = 300000
         '
         'Timer_DelayProgram
         '

@@ -64,7 +64,7 @@ Partial Public Class Main_Frm
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemDetails Then
             Dim obj_GetItemList As GetItemDetailReq = obj_Msg.MsgContent.GetContent(GetType(GetItemDetailReq))
-            Dim obj_GetItemDetailRsp As New GeItemDetailRsp
+            Dim obj_GetItemDetailRsp As New GetItemDetailRsp
             obj_GetItemDetailRsp = GetItemDetail(obj_GetItemList.ItemCode)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
@@ -76,7 +76,7 @@ Partial Public Class Main_Frm
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemDetailsWithDeviceID Then
             Dim obj_GetItemList As GetItemDetailWithDeviceIDReq = obj_Msg.MsgContent.GetContent(GetType(GetItemDetailWithDeviceIDReq))
-            Dim obj_GetItemDetailRsp As New GeItemDetailRsp
+            Dim obj_GetItemDetailRsp As New GetItemDetailRsp
             obj_GetItemDetailRsp = GetItemDetailWithDeviceID(obj_GetItemList.ItemCode, obj_GetItemList.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
@@ -89,7 +89,7 @@ Partial Public Class Main_Frm
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItems Then
 
             Dim obj_GetItemList As List(Of String) = obj_Msg.MsgContent.GetContent(GetType(List(Of String)))
-            Dim obj_GetItems As New List(Of GeItemDetailRsp)
+            Dim obj_GetItems As New List(Of GetItemDetailRsp)
             obj_GetItems = GetItems(obj_GetItemList)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
@@ -101,8 +101,8 @@ Partial Public Class Main_Frm
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemsWithDeviceID Then
 
-            Dim obj_GetItem As GetItemswithDeviceIDReq = obj_Msg.MsgContent.GetContent(GetType(GetItemswithDeviceIDReq))
-            Dim obj_GetItems As List(Of GeItemDetailRsp) = GetItemsWithDeviceID(obj_GetItem.DeviceID, obj_GetItem.ItemCodes)
+            Dim obj_GetItem As GetItemsWithDeviceIDReq = obj_Msg.MsgContent.GetContent(GetType(GetItemsWithDeviceIDReq))
+            Dim obj_GetItems As List(Of GetItemDetailRsp) = GetItemsWithDeviceID(obj_GetItem.DeviceID, obj_GetItem.ItemCodes)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemsWithDeviceIDRsp

@@ -141,7 +141,7 @@ Public Class AdminScreenTests
         Using host As New GatewayHost(), license As New LicenseStandIn(host.Port + 1000)
             Register(host, "DEV-S")
             ShowLicenses(host, license)
-            Press(host.Form, Sub() host.Form.DonwloadSettingToolStripMenuItem.PerformClick())
+            Press(host.Form, Sub() host.Form.DownloadSettingToolStripMenuItem.PerformClick())
             Dim dialog As DownloadSettings_Frm = WaitForForm("DownloadSettings_Frm")
             Dim groups As CheckedListBox = dialog.ItemGroup_CheckedListBox
             Assert.True(OnUI(dialog, Function() groups.Items.Count > 1 AndAlso groups.CheckedItems.Count = groups.Items.Count AndAlso dialog.CustomerType_CheckedListBox.CheckedItems.Count = dialog.CustomerType_CheckedListBox.Items.Count))
@@ -161,7 +161,7 @@ Public Class AdminScreenTests
             Assert.Equal(1, host.Book.GetDataTable("select count(*) from Z_DownloadCustomerTypeSetting where DeviceID='DEV-S'").Rows(0)(0))
             Assert.False(host.Book.GetDataTable("select Outstanding from Z_DownloadSetting where DeviceID='DEV-S'").Rows(0)(0))
 
-            Press(host.Form, Sub() host.Form.DonwloadSettingToolStripMenuItem.PerformClick())
+            Press(host.Form, Sub() host.Form.DownloadSettingToolStripMenuItem.PerformClick())
             dialog = WaitForForm("DownloadSettings_Frm")
             Assert.Equal(kept, OnUI(dialog, Function() dialog.ItemGroup_CheckedListBox.CheckedItems.Cast(Of Object).Select(Function(i) i.ToString()).ToArray()))
             Assert.False(OnUI(dialog, Function() dialog.Outstanding_CheckBox.Checked))
@@ -207,10 +207,10 @@ Public Class AdminScreenTests
             Register(host, "DEV-T")
             host.OnUI(Sub()
                           host.Form.URL_TextBox.Text = "127.0.0.1:" & license.Port
-                          host.Form.Timer1.Interval = 200
+                          host.Form.LicenseCheck_Tmr.Interval = 200
                       End Sub)
             Assert.True(WaitUntil(Function() license.Printed("GetLatestGatewayVersion")))
-            host.OnUI(Sub() host.Form.Timer1.Interval = 300000)
+            host.OnUI(Sub() host.Form.LicenseCheck_Tmr.Interval = 300000)
             Assert.True(WaitUntil(Function() license.Printed("RefreshCompanyLicense")))
         End Using
     End Sub

@@ -49,7 +49,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetItemDetailsSendsItemWithEachUom()
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GeItemDetailRsp)(3, New GetItemDetailReq With {.ItemCode = "TEA"})
+            Dim reply = client.Request(Of GetItemDetailRsp)(3, New GetItemDetailReq With {.ItemCode = "TEA"})
             Assert.Equal("", reply.Message)
             Assert.Equal({"TEA", "Green Tea", "Box of 20", "DRINK", "TRADING", "BOX", "SR"}, {reply.ItemCode, reply.Description, reply.Desc2, reply.ItemGroup, reply.ItemType, reply.SalesUOM, reply.TaxType})
             Assert.Equal({"BOX 8.50 111 12", "CTN 95.00 222 3"}, reply.Details.Select(Function(d) d.SalesUOM & " " & d.Price.ToString("0.00") & " " & d.Barcode & " " & d.BalQty.ToString("0")).OrderBy(Function(s) s).ToArray())
@@ -59,8 +59,8 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetItemsSendsTheItemsFound()
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of List(Of GeItemDetailRsp))(12, New List(Of String) From {"OLD", "NOPE"})
-            Dim old As GeItemDetailRsp = Assert.Single(reply)
+            Dim reply = client.Request(Of List(Of GetItemDetailRsp))(12, New List(Of String) From {"OLD", "NOPE"})
+            Dim old As GetItemDetailRsp = Assert.Single(reply)
             Assert.Equal({"OLD", "Old Tea", "", "DRINK", "", ""}, {old.ItemCode, old.Description, old.Desc2, old.ItemGroup, old.TaxType, old.Message})
             Assert.Empty(old.Details)
         End Using
@@ -70,7 +70,7 @@ Public Class MasterDataTests
     Public Sub GetItemsWithDeviceIDTakesBalanceOfDeviceLocation()
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
             Enable(host, client, "D1", location:="BR")
-            Dim tea As GeItemDetailRsp = Assert.Single(client.Request(Of List(Of GeItemDetailRsp))(21, New GetItemswithDeviceIDReq With {.DeviceID = "D1", .ItemCodes = New List(Of String) From {"TEA", "NOPE"}}))
+            Dim tea As GetItemDetailRsp = Assert.Single(client.Request(Of List(Of GetItemDetailRsp))(21, New GetItemsWithDeviceIDReq With {.DeviceID = "D1", .ItemCodes = New List(Of String) From {"TEA", "NOPE"}}))
             Assert.Equal("Green Tea", tea.Description)
             Assert.Equal({"BOX 7 8.50 8.00 7.50 9.00", "CTN 0 95.00 90.00 85.00 100.00"}, tea.Details.Select(Function(d) d.SalesUOM & " " & d.BalQty.ToString("0") & " " & d.Price.ToString("0.00") & " " & d.Price2.ToString("0.00") & " " & d.MinSalePrice.ToString("0.00") & " " & d.MaxSalePrice.ToString("0.00")).OrderBy(Function(s) s).ToArray())
         End Using
@@ -81,10 +81,10 @@ Public Class MasterDataTests
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
             Enable(host, client, "AT-HQ", location:="HQ")
             Enable(host, client, "NOWHERE")
-            Dim atHQ = client.Request(Of GeItemDetailRsp)(23, New GetItemDetailWithDeviceIDReq With {.DeviceID = "AT-HQ", .ItemCode = "TEA"})
+            Dim atHQ = client.Request(Of GetItemDetailRsp)(23, New GetItemDetailWithDeviceIDReq With {.DeviceID = "AT-HQ", .ItemCode = "TEA"})
             Assert.Equal("Green Tea", atHQ.Description)
             Assert.Equal({"BOX 5 7.50", "CTN 0 85.00"}, atHQ.Details.Select(Function(d) d.SalesUOM & " " & d.BalQty.ToString("0") & " " & d.MinSalePrice.ToString("0.00")).OrderBy(Function(s) s).ToArray())
-            Dim anywhere = client.Request(Of GeItemDetailRsp)(23, New GetItemDetailWithDeviceIDReq With {.DeviceID = "NOWHERE", .ItemCode = "TEA"})
+            Dim anywhere = client.Request(Of GetItemDetailRsp)(23, New GetItemDetailWithDeviceIDReq With {.DeviceID = "NOWHERE", .ItemCode = "TEA"})
             Assert.Equal({12D, 3D}, anywhere.Details.OrderBy(Function(d) d.SalesUOM).Select(Function(d) d.BalQty).ToArray())
         End Using
     End Sub
