@@ -78,7 +78,7 @@ Public Class AdminScreenTests
     Private Shared Sub Register(ByVal host As GatewayHost, ByVal ParamArray devices() As String)
         Using client As FrameClient = host.Connect()
             For Each device As String In devices
-                client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = device, .Platform = "Android", .Model = "M", .DeviceVersion = "1", .SoftwareVersion = "1"})
+                client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = device, .Platform = "Android", .Model = "M", .DeviceVersion = "1", .SoftwareVersion = "1"})
             Next
         End Using
     End Sub

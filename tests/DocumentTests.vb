@@ -6,7 +6,7 @@ Public Class DocumentTests
 
     ''' <summary>Registers the device (function 7) and enables it as the License tab's save does.</summary>
     Private Shared Sub Enable(ByVal host As GatewayHost, ByVal client As FrameClient, ByVal device As String)
-        client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = device})
+        client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = device})
         host.Book.ExecuteNonQuery("update Z_License set Disable='false', Agent='ADMIN', Location='HQ' where DeviceID='" & device & "'")
     End Sub
 
@@ -47,7 +47,7 @@ Public Class DocumentTests
             req.AmountDiscount = 4.4D
             req.Details.Insert(0, New CreateSalesOrderReq.SoLine_Cls With {.ItemCode = "COKE", .Qty = 10, .SalesUOM = "CAN", .Price = 2.5D, .AmountDiscount = 5, .PercentageDiscount = 10, .Foc = 2, .TaxType = "SR", .TaxRate = 6, .TaxAmount = 1.2D})
             req.Details.Insert(1, New CreateSalesOrderReq.SoLine_Cls With {.ItemCode = "BREAD", .Qty = 5, .SalesUOM = "PCS", .Price = 3.2D, .PercentageDiscount = 10})
-            Dim reply = client.Request(Of CreateSalesOrderRsp)(8, req)
+            Dim reply = client.Request(Of CreateSalesOrderRsp)(Function_Enum.CreateSalesOrder, req)
             Assert.Equal("", reply.Message)
             Assert.Equal("SO-000001", reply.AutocountSoNo)
             Dim so As DataRow = host.Book.GetDataTable("select * from SO").Rows(0)
@@ -66,7 +66,7 @@ Public Class DocumentTests
     Public Sub CashSaleIsSavedWithDeviceLocation()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            Dim reply = client.Request(Of CreateCashSalesRsp)(15, Sale("M-CS-1", "Cash"))
+            Dim reply = client.Request(Of CreateCashSalesRsp)(Function_Enum.CreateCashSales, Sale("M-CS-1", "Cash"))
             Assert.Equal("", reply.Message)
             Assert.Equal("CS-000001", reply.AutocountCsNo)
             Dim cs As DataRow = host.Book.GetDataTable("select * from CS").Rows(0)
@@ -79,7 +79,7 @@ Public Class DocumentTests
     Public Sub NewCashSalePaidInCashGetsItsPayment()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            Dim reply = client.Request(Of CreateCashSalesRsp)(27, Sale("M-CS-2", "Cash"))
+            Dim reply = client.Request(Of CreateCashSalesRsp)(Function_Enum.CreateNewCashSales, Sale("M-CS-2", "Cash"))
             Assert.Equal("", reply.Message)
             Assert.Equal("CS-000001", reply.AutocountCsNo)
             Dim cs As DataRow = host.Book.GetDataTable("select * from CS").Rows(0)
@@ -96,7 +96,7 @@ Public Class DocumentTests
     Public Sub CreditNoteIsSavedWithLocationPerLine()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            Dim reply = client.Request(Of CreditNoteRsp)(24, Note("M-CN-1"))
+            Dim reply = client.Request(Of CreditNoteRsp)(Function_Enum.CreateCreditNote, Note("M-CN-1"))
             Assert.Equal("", reply.Message)
             Assert.Equal("CN-000001", reply.AutocountCNNo)
             Dim cn As DataRow = host.Book.GetDataTable("select * from CN").Rows(0)
@@ -110,7 +110,7 @@ Public Class DocumentTests
     Public Sub PaymentIsSavedWithChequeAndCashLines()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            Dim reply = client.Request(Of CreateARPaymentRsp)(9, Receipt("M-OR-1"))
+            Dim reply = client.Request(Of CreateARPaymentRsp)(Function_Enum.CreateARPayment, Receipt("M-OR-1"))
             Assert.Equal("", reply.Message)
             Assert.Equal("OR-000001", reply.AutocountReNo)
             Dim pay As DataRow = host.Book.GetDataTable("select * from ARPayment").Rows(0)
@@ -127,22 +127,22 @@ Public Class DocumentTests
     Public Sub DuplicateCheckRefusesRepeatOnlyWhenOn()
         Using host As New GatewayHost(GatewayHost.SettingRow.Replace("'1.0.0', 0", "'1.0.0', 1")), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            Dim requests As New Dictionary(Of Integer, Object) From {{8, Order("M-1", 50)}, {27, Sale("M-2", "Cash")}, {24, Note("M-3")}, {9, Receipt("M-4")}}
+            Dim requests As New Dictionary(Of Function_Enum, Object) From {{Function_Enum.CreateSalesOrder, Order("M-1", 50)}, {Function_Enum.CreateNewCashSales, Sale("M-2", "Cash")}, {Function_Enum.CreateCreditNote, Note("M-3")}, {Function_Enum.CreateARPayment, Receipt("M-4")}}
             For Each req In requests
                 Assert.Equal("", client.Request(Of JObject)(req.Key, req.Value)("Message").ToString())
                 Assert.Contains(" Exist.Please Check", client.Request(Of JObject)(req.Key, req.Value)("Message").ToString())
             Next
             Assert.Equal({1, 1, 1, 1}, {Count(host, "select count(*) from SO"), Count(host, "select count(*) from CS"), Count(host, "select count(*) from CN"), Count(host, "select count(*) from ARPayment where DocNo2='M-4'")})
             host.Book.ExecuteNonQuery("update Z_GatewaySetting set CheckDuplicate='false'")
-            Assert.Equal("SO-000002", client.Request(Of CreateSalesOrderRsp)(8, requests(8)).AutocountSoNo)
+            Assert.Equal("SO-000002", client.Request(Of CreateSalesOrderRsp)(Function_Enum.CreateSalesOrder, requests(Function_Enum.CreateSalesOrder)).AutocountSoNo)
         End Using
     End Sub
 
     <Fact>
     Public Sub DisabledDeviceIsRefusedAndNothingIsWritten()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
-            client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = "DEV-1"})
-            For Each req In New Dictionary(Of Integer, Object) From {{8, Order("M-1", 50)}, {15, Sale("M-2", "Cash")}, {27, Sale("M-3", "Cash")}, {24, Note("M-4")}, {9, Receipt("M-5")}}
+            client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = "DEV-1"})
+            For Each req In New Dictionary(Of Function_Enum, Object) From {{Function_Enum.CreateSalesOrder, Order("M-1", 50)}, {Function_Enum.CreateCashSales, Sale("M-2", "Cash")}, {Function_Enum.CreateNewCashSales, Sale("M-3", "Cash")}, {Function_Enum.CreateCreditNote, Note("M-4")}, {Function_Enum.CreateARPayment, Receipt("M-5")}}
                 Assert.Equal("License Disable", client.Request(Of JObject)(req.Key, req.Value)("Message").ToString())
             Next
             Assert.Equal(0, Count(host, "select (select count(*) from SO) + (select count(*) from CS) + (select count(*) from CN) + (select count(*) from ARPayment)"))
@@ -153,11 +153,11 @@ Public Class DocumentTests
     Public Sub DocumentOverCreditOrOverdueLimitIsRefused()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            Dim reply = client.Request(Of CreateSalesOrderRsp)(8, Order("M-1", 20000))
+            Dim reply = client.Request(Of CreateSalesOrderRsp)(Function_Enum.CreateSalesOrder, Order("M-1", 20000))
             Assert.Equal("", reply.AutocountSoNo)
             Assert.Contains("credit limit " & (10000D).ToString("0.00"), reply.Message)
             host.Book.ExecuteNonQuery("update Debtor set OverdueLimit=100 where AccNo='300-A001'")
-            Assert.Contains("overdue limit " & (100D).ToString("0.00"), client.Request(Of CreateSalesOrderRsp)(8, Order("M-2", 50)).Message)
+            Assert.Contains("overdue limit " & (100D).ToString("0.00"), client.Request(Of CreateSalesOrderRsp)(Function_Enum.CreateSalesOrder, Order("M-2", 50)).Message)
             Assert.Equal(0, Count(host, "select count(*) from SO"))
         End Using
     End Sub
@@ -166,10 +166,10 @@ Public Class DocumentTests
     Public Sub NotificationIsWrittenOnlyWhenOn()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
             Enable(host, client, "DEV-1")
-            client.Request(Of CreateSalesOrderRsp)(8, Order("M-1", 50))
+            client.Request(Of CreateSalesOrderRsp)(Function_Enum.CreateSalesOrder, Order("M-1", 50))
             Assert.Equal(0, Count(host, "select count(*) from Notif"))
             host.Book.ExecuteNonQuery("update Z_GatewaySetting set Notification='true'")
-            Assert.Equal("SO-000002", client.Request(Of CreateSalesOrderRsp)(8, Order("M-2", 50)).AutocountSoNo)
+            Assert.Equal("SO-000002", client.Request(Of CreateSalesOrderRsp)(Function_Enum.CreateSalesOrder, Order("M-2", 50)).AutocountSoNo)
             Dim notif As DataRow = host.Book.GetDataTable("select Header, UserID from Notif n join NotifRecipient r on r.NotifKey = n.NotifKey").Rows(0)
             Assert.Equal({"Generate New SO No: SO-000002", "ADMIN"}, {notif(0), notif(1)})
         End Using

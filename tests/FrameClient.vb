@@ -51,8 +51,8 @@ Public Class FrameClient
             Dim data() As Byte = ReadBytes(length)
             Dim frame As New Frame With {.Function = data(4), .Version = data(5)}
             frame.Content = If(frame.Version > 1, Encoding.Unicode.GetString(data, 10, length - 10), Encoding.GetEncoding(1252).GetString(data, 10, length - 10))
-            If frame.Function <> 254 Then Return frame
-            Send(Encode(255, ""))
+            If frame.Function <> Function_Enum.LinkTestReq Then Return frame
+            Send(Encode(Function_Enum.LinkTestRsp, ""))
         Loop
     End Function
 

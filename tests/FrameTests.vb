@@ -27,7 +27,7 @@ Public Class FrameTests
         Dim server As GatewayServer = StartServer(20901, received)
         Try
             Using client As New FrameClient(20901)
-                Dim frame() As Byte = FrameClient.Encode(11, "{""Version"":""1.2.3""}")
+                Dim frame() As Byte = FrameClient.Encode(Function_Enum.TestConnection, "{""Version"":""1.2.3""}")
                 client.Send(frame)
                 Assert.True(WaitUntil(Function() received.Count = 1))
                 client.Send(frame.Take(9).ToArray())
@@ -49,8 +49,8 @@ Public Class FrameTests
         Dim server As GatewayServer = StartServer(20902, New List(Of GatewayServer.Message))
         Try
             Using client As New FrameClient(20902)
-                client.Send(FrameClient.Encode(254, ""))
-                Assert.Equal(255, client.Receive().Function)
+                client.Send(FrameClient.Encode(Function_Enum.LinkTestReq, ""))
+                Assert.Equal(Function_Enum.LinkTestRsp, client.Receive().Function)
                 client.Send(New Byte() {0, 0, 0, 3, 1, 2, 3})
                 Assert.Throws(Of IO.IOException)(Sub() client.Receive())
             End Using

@@ -5,7 +5,7 @@ Public Class MasterDataTests
 
     ''' <summary>Registers the device (GetLicense) and enables it as the License tab's save does.</summary>
     Private Shared Sub Enable(ByVal host As GatewayHost, ByVal client As FrameClient, ByVal device As String, Optional ByVal agent As String = "", Optional ByVal location As String = "")
-        client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = device})
+        client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = device})
         host.Book.ExecuteNonQuery("update Z_License set Agent='" & agent & "', Location='" & location & "', Disable='false' where DeviceID='" & device & "'")
     End Sub
 
@@ -15,13 +15,13 @@ Public Class MasterDataTests
     End Function
 
     Private Shared Function ItemList(ByVal client As FrameClient, ByVal device As String) As String()
-        Dim reply = client.Request(Of GetItemListRsp)(2, New GetItemListReq With {.DeviceID = device})
+        Dim reply = client.Request(Of GetItemListRsp)(Function_Enum.GetItemList, New GetItemListReq With {.DeviceID = device})
         Assert.Equal("", reply.Message)
         Return reply.ListDetails.Select(Function(d) d.ItemCodes).OrderBy(Function(c) c).ToArray()
     End Function
 
     Private Shared Function CustomerList(ByVal client As FrameClient, ByVal device As String) As String()
-        Dim reply = client.Request(Of GetCustomerListRsp)(4, New GetCustomerListReq With {.DeviceID = device})
+        Dim reply = client.Request(Of GetCustomerListRsp)(Function_Enum.GetCustomerList, New GetCustomerListReq With {.DeviceID = device})
         Assert.Equal("", reply.Message)
         Return reply.ListDetails.Select(Function(d) d.AccNo).OrderBy(Function(c) c).ToArray()
     End Function
@@ -49,7 +49,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetItemDetailsSendsItemWithEachUom()
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GetItemDetailRsp)(3, New GetItemDetailReq With {.ItemCode = "TEA"})
+            Dim reply = client.Request(Of GetItemDetailRsp)(Function_Enum.GetItemDetails, New GetItemDetailReq With {.ItemCode = "TEA"})
             Assert.Equal("", reply.Message)
             Assert.Equal({"TEA", "Green Tea", "Box of 20", "DRINK", "TRADING", "BOX", "SR"}, {reply.ItemCode, reply.Description, reply.Desc2, reply.ItemGroup, reply.ItemType, reply.SalesUOM, reply.TaxType})
             Assert.Equal({"BOX 8.50 111 12", "CTN 95.00 222 3"}, reply.Details.Select(Function(d) d.SalesUOM & " " & d.Price.ToString("0.00") & " " & d.Barcode & " " & d.BalQty.ToString("0")).OrderBy(Function(s) s).ToArray())
@@ -59,7 +59,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetItemsSendsTheItemsFound()
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of List(Of GetItemDetailRsp))(12, New List(Of String) From {"OLD", "NOPE"})
+            Dim reply = client.Request(Of List(Of GetItemDetailRsp))(Function_Enum.GetItems, New List(Of String) From {"OLD", "NOPE"})
             Dim old As GetItemDetailRsp = Assert.Single(reply)
             Assert.Equal({"OLD", "Old Tea", "", "DRINK", "", ""}, {old.ItemCode, old.Description, old.Desc2, old.ItemGroup, old.TaxType, old.Message})
             Assert.Empty(old.Details)
@@ -70,7 +70,7 @@ Public Class MasterDataTests
     Public Sub GetItemsWithDeviceIDTakesBalanceOfDeviceLocation()
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
             Enable(host, client, "D1", location:="BR")
-            Dim tea As GetItemDetailRsp = Assert.Single(client.Request(Of List(Of GetItemDetailRsp))(21, New GetItemsWithDeviceIDReq With {.DeviceID = "D1", .ItemCodes = New List(Of String) From {"TEA", "NOPE"}}))
+            Dim tea As GetItemDetailRsp = Assert.Single(client.Request(Of List(Of GetItemDetailRsp))(Function_Enum.GetItemsWithDeviceID, New GetItemsWithDeviceIDReq With {.DeviceID = "D1", .ItemCodes = New List(Of String) From {"TEA", "NOPE"}}))
             Assert.Equal("Green Tea", tea.Description)
             Assert.Equal({"BOX 7 8.50 8.00 7.50 9.00", "CTN 0 95.00 90.00 85.00 100.00"}, tea.Details.Select(Function(d) d.SalesUOM & " " & d.BalQty.ToString("0") & " " & d.Price.ToString("0.00") & " " & d.Price2.ToString("0.00") & " " & d.MinSalePrice.ToString("0.00") & " " & d.MaxSalePrice.ToString("0.00")).OrderBy(Function(s) s).ToArray())
         End Using
@@ -81,10 +81,10 @@ Public Class MasterDataTests
         Using host As New GatewayHost(Tea), client As FrameClient = host.Connect()
             Enable(host, client, "AT-HQ", location:="HQ")
             Enable(host, client, "NOWHERE")
-            Dim atHQ = client.Request(Of GetItemDetailRsp)(23, New GetItemDetailWithDeviceIDReq With {.DeviceID = "AT-HQ", .ItemCode = "TEA"})
+            Dim atHQ = client.Request(Of GetItemDetailRsp)(Function_Enum.GetItemDetailsWithDeviceID, New GetItemDetailWithDeviceIDReq With {.DeviceID = "AT-HQ", .ItemCode = "TEA"})
             Assert.Equal("Green Tea", atHQ.Description)
             Assert.Equal({"BOX 5 7.50", "CTN 0 85.00"}, atHQ.Details.Select(Function(d) d.SalesUOM & " " & d.BalQty.ToString("0") & " " & d.MinSalePrice.ToString("0.00")).OrderBy(Function(s) s).ToArray())
-            Dim anywhere = client.Request(Of GetItemDetailRsp)(23, New GetItemDetailWithDeviceIDReq With {.DeviceID = "NOWHERE", .ItemCode = "TEA"})
+            Dim anywhere = client.Request(Of GetItemDetailRsp)(Function_Enum.GetItemDetailsWithDeviceID, New GetItemDetailWithDeviceIDReq With {.DeviceID = "NOWHERE", .ItemCode = "TEA"})
             Assert.Equal({12D, 3D}, anywhere.Details.OrderBy(Function(d) d.SalesUOM).Select(Function(d) d.BalQty).ToArray())
         End Using
     End Sub
@@ -139,7 +139,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetCustomerDetailsSendsDebtorWithOutstanding()
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 0, 70) & Invoice("400-C001", 0, 0)), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GetCustomerDetailRsp)(5, New GetCustomerDetailReq With {.AccNo = "400-C001"})
+            Dim reply = client.Request(Of GetCustomerDetailRsp)(Function_Enum.GetCustoerDetails, New GetCustomerDetailReq With {.AccNo = "400-C001"})
             Assert.Equal("", reply.Message)
             Assert.Equal({"400-C001", "Gamma Store", "RETAIL", "ANN", "T", "9 Gamma Rd Ipoh    "}, {reply.AccNo, reply.CompanyName, reply.CustomerType, reply.SalesAgent, reply.IsActive, reply.BillingAddress})
             Assert.Equal({800D, 70D, 70D}, {reply.CreditLimit, reply.OutStanding, reply.Aging0})
@@ -150,7 +150,7 @@ Public Class MasterDataTests
     Public Sub AgingPutsUnpaidInvoicesInMonthBuckets()
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 0, 1) & Invoice("400-C001", 1, 2) & Invoice("400-C001", 3, 4) & Invoice("400-C001", 3, 8) &
                                       Invoice("400-C001", 5, 16) & Invoice("400-C001", 6, 32) & Invoice("400-C001", 9, 64) & Invoice("400-C001", 2, 0)), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GetCustomerDetailRsp)(5, New GetCustomerDetailReq With {.AccNo = "400-C001"})
+            Dim reply = client.Request(Of GetCustomerDetailRsp)(Function_Enum.GetCustoerDetails, New GetCustomerDetailReq With {.AccNo = "400-C001"})
             Assert.Equal({1D, 2D, 0D, 12D, 0D, 16D, 96D}, {reply.Aging0, reply.Aging1, reply.Aging2, reply.Aging3, reply.Aging4, reply.Aging5, reply.Aging6})
             Assert.Equal(127D, reply.OutStanding)
         End Using
@@ -159,7 +159,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetCustomersSendsEachAccountInOrder()
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 2, 25)), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of List(Of GetCustomerDetailRsp))(13, New List(Of String) From {"400-C001", "300-B001"})
+            Dim reply = client.Request(Of List(Of GetCustomerDetailRsp))(Function_Enum.GetCustomers, New List(Of String) From {"400-C001", "300-B001"})
             Assert.Equal({"400-C001", "300-B001"}, reply.Select(Function(c) c.AccNo).ToArray())
             Assert.Equal({25D, 25D, 0D}, {reply(0).OutStanding, reply(0).Aging2, reply(1).OutStanding})
             Assert.Equal("Beta Wholesale", reply(1).CompanyName)
@@ -169,7 +169,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetCustomersWithDeviceIDSendsCurrencyAddressLinesAndAging()
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 1, 40)), client As FrameClient = host.Connect()
-            Dim gamma As GetCustomerDetailRsp2 = Assert.Single(client.Request(Of List(Of GetCustomerDetailRsp2))(22, New GetCustomersWithDeviceIDReq With {.DeviceID = "D1", .AccNo = New List(Of String) From {"400-C001"}}))
+            Dim gamma As GetCustomerDetailRsp2 = Assert.Single(client.Request(Of List(Of GetCustomerDetailRsp2))(Function_Enum.GetCustomersWithDeviceID, New GetCustomersWithDeviceIDReq With {.DeviceID = "D1", .AccNo = New List(Of String) From {"400-C001"}}))
             Assert.Equal({"400-C001", "USD", "9 Gamma Rd", "Ipoh", ""}, {gamma.AccNo, gamma.CurrencyCode, gamma.BillingAddress1, gamma.BillingAddress2, gamma.Message})
             Assert.Equal({40D, 40D}, {gamma.OutStanding, gamma.Aging1})
         End Using
@@ -179,7 +179,7 @@ Public Class MasterDataTests
     Public Sub DownloadSettingSwitchesOffOutstandingAndAging()
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 1, 40)), client As FrameClient = host.Connect()
             host.Book.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('NONE','False', 'False',1 ), ('AGING','False', 'True',1 )")
-            Dim request As Func(Of String, GetCustomerDetailRsp2) = Function(device) Assert.Single(client.Request(Of List(Of GetCustomerDetailRsp2))(22, New GetCustomersWithDeviceIDReq With {.DeviceID = device, .AccNo = New List(Of String) From {"400-C001"}}))
+            Dim request As Func(Of String, GetCustomerDetailRsp2) = Function(device) Assert.Single(client.Request(Of List(Of GetCustomerDetailRsp2))(Function_Enum.GetCustomersWithDeviceID, New GetCustomersWithDeviceIDReq With {.DeviceID = device, .AccNo = New List(Of String) From {"400-C001"}}))
             Dim none As GetCustomerDetailRsp2 = request("NONE")
             Assert.Equal({"Gamma Store", "USD"}, {none.CompanyName, none.CurrencyCode})
             Assert.Equal({0D, 0D}, {none.OutStanding, none.Aging1})
@@ -191,7 +191,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub GetCustomersWithCurrencyCodeSendsDebtorCurrency()
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 0, 9)), client As FrameClient = host.Connect()
-            Dim gamma As GetCustomersDetailRsp2 = Assert.Single(client.Request(Of List(Of GetCustomersDetailRsp2))(19, New List(Of String) From {"400-C001"}))
+            Dim gamma As GetCustomersDetailRsp2 = Assert.Single(client.Request(Of List(Of GetCustomersDetailRsp2))(Function_Enum.GetCustomersWithCurrencyCode, New List(Of String) From {"400-C001"}))
             Assert.Equal({"400-C001", "Gamma Store", "USD", ""}, {gamma.AccNo, gamma.CompanyName, gamma.CurrencyCode, gamma.Message})
             Assert.Equal({9D, 9D}, {gamma.OutStanding, gamma.Aging0})
         End Using
@@ -202,8 +202,8 @@ Public Class MasterDataTests
         Using host As New GatewayHost(Debtors), client As FrameClient = host.Connect()
             Dim accounts As New List(Of String) From {"400-C001", "NOPE", "300-B001"}
             Dim replies As New List(Of List(Of GetCustomerDetailRsp2)) From {
-                client.Request(Of List(Of GetCustomerDetailRsp2))(13, accounts), client.Request(Of List(Of GetCustomerDetailRsp2))(19, accounts),
-                client.Request(Of List(Of GetCustomerDetailRsp2))(22, New GetCustomersWithDeviceIDReq With {.DeviceID = "D1", .AccNo = accounts})}
+                client.Request(Of List(Of GetCustomerDetailRsp2))(Function_Enum.GetCustomers, accounts), client.Request(Of List(Of GetCustomerDetailRsp2))(Function_Enum.GetCustomersWithCurrencyCode, accounts),
+                client.Request(Of List(Of GetCustomerDetailRsp2))(Function_Enum.GetCustomersWithDeviceID, New GetCustomersWithDeviceIDReq With {.DeviceID = "D1", .AccNo = accounts})}
             For Each reply As List(Of GetCustomerDetailRsp2) In replies
                 Assert.Equal({"400-C001", ""}, reply.Select(Function(c) c.AccNo).ToArray())
                 Assert.Equal("", reply(0).Message)
@@ -217,7 +217,7 @@ Public Class MasterDataTests
         Using host As New GatewayHost(Debtors & Invoice("400-C001", 0, 10) & "INSERT INTO IVDTL (DocKey, ItemCode, UOM, Qty, UnitPrice) VALUES ((SELECT MAX(DocKey) FROM IV), 'COKE', 'CAN', 12, 2.40);" &
                                       "INSERT INTO CS (DocDate, DebtorCode) VALUES ('2025-03-04 00:00:00', '400-C001'); INSERT INTO CSDTL (DocKey, ItemCode, UOM, Qty, UnitPrice) VALUES ((SELECT MAX(DocKey) FROM CS), 'BREAD', 'PCS', 3, 3.10);"),
               client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GetCustomerDetailRsp2)(17, New GetCustomerDetailReq2 With {.AccNo = "400-C001"})
+            Dim reply = client.Request(Of GetCustomerDetailRsp2)(Function_Enum.GetCustomerDetailWithPriceHistory, New GetCustomerDetailReq2 With {.AccNo = "400-C001"})
             Assert.Equal({"400-C001", "USD", "Gamma Store", ""}, {reply.AccNo, reply.CurrencyCode, reply.CompanyName, reply.Message})
             Assert.Equal({10D, 10D}, {reply.OutStanding, reply.Aging0})
             Assert.Equal({"BREAD PCS 3 3.10 2025-03-04", "COKE CAN 12 2.40 " & Today.ToString("yyyy-MM-01")},
@@ -233,7 +233,7 @@ Public Class MasterDataTests
         Next
         sql &= "INSERT INTO IV (DocDate, DebtorCode) VALUES ('2025-02-01 00:00:00', '300-B001'); INSERT INTO IVDTL (DocKey, ItemCode, UOM, Qty, UnitPrice) VALUES ((SELECT MAX(DocKey) FROM IV), 'COKE', 'CTN', 1, 0), ((SELECT MAX(DocKey) FROM IV), 'COKE', 'CAN', 1, 2);"
         Using host As New GatewayHost(sql), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GetCustomerDetailRsp2)(17, New GetCustomerDetailReq2 With {.AccNo = "300-B001"})
+            Dim reply = client.Request(Of GetCustomerDetailRsp2)(Function_Enum.GetCustomerDetailWithPriceHistory, New GetCustomerDetailReq2 With {.AccNo = "300-B001"})
             Assert.Equal({"CAN 2", "CTN 57", "CTN 56", "CTN 55", "CTN 54", "CTN 53"}, reply.PriceHistory.Select(Function(h) h.Uom & " " & h.UnitPrice.ToString("0")).ToArray())
         End Using
     End Sub
@@ -266,7 +266,7 @@ Public Class MasterDataTests
     Public Sub GetSettingSendsGstFooterProfileListsAndPermissions()
         Using host As New GatewayHost(Settings), client As FrameClient = host.Connect()
             EnableWithoutCashSales(host, client)
-            AssertSettings(client.Request(Of GetSettingListRsp2)(16, New GetSettingListReq With {.DeviceID = "D1"}))
+            AssertSettings(client.Request(Of GetSettingListRsp2)(Function_Enum.GetSetting, New GetSettingListReq With {.DeviceID = "D1"}))
         End Using
     End Sub
 
@@ -274,7 +274,7 @@ Public Class MasterDataTests
     Public Sub GetSettingWithCurrencySendsCurrencies()
         Using host As New GatewayHost(Settings), client As FrameClient = host.Connect()
             EnableWithoutCashSales(host, client)
-            Dim reply = client.Request(Of GetSettingListRsp2)(18, New GetSettingListReq2 With {.DeviceID = "D1"})
+            Dim reply = client.Request(Of GetSettingListRsp2)(Function_Enum.GetSettingWithCurrency, New GetSettingListReq2 With {.DeviceID = "D1"})
             AssertSettings(reply)
             Assert.Equal({"MYR RM", "USD $"}, reply.Currency.Select(Function(c) c.CurrencyCode & " " & c.CurrencySymbol).OrderBy(Function(s) s).ToArray())
         End Using
@@ -285,7 +285,7 @@ Public Class MasterDataTests
         Using host As New GatewayHost(Settings), client As FrameClient = host.Connect()
             EnableWithoutCashSales(host, client)
             host.Book.ExecuteNonQuery("Update Z_PrintingSetting set NoOfCopyTaxInvoice='2', NoOfCopyStockReturn='3', NoOfCopyPaymentReceipt=NULL, NoOfCopySalesOrder='5'")
-            Dim reply = client.Request(Of GetSettingListRsp2)(25, New GetSettingListReq2 With {.DeviceID = "D1"})
+            Dim reply = client.Request(Of GetSettingListRsp2)(Function_Enum.GetSettingWithPrinting, New GetSettingListReq2 With {.DeviceID = "D1"})
             AssertSettings(reply)
             Assert.Equal(2, reply.Currency.Count)
             Assert.Equal({2, 3, 1, 5}, {reply.Printing.NoOfCopyTaxInvoice, reply.Printing.NoOfCopyStockReturn, reply.Printing.NoOfCopyPaymentReceipt, reply.Printing.NoOfCopySalesOrder})
@@ -297,7 +297,7 @@ Public Class MasterDataTests
         Using host As New GatewayHost(Settings), client As FrameClient = host.Connect()
             EnableWithoutCashSales(host, client)
             host.Book.ExecuteNonQuery("update Z_PrintingSetting set NoOfCopySalesOrder=4; update Z_PermissionSetting set AllowEditCashSales='false', AllowEditSalesOrder=NULL")
-            Dim reply = client.Request(Of GetSettingListRsp2)(26, New GetSettingListReq2 With {.DeviceID = "D1"})
+            Dim reply = client.Request(Of GetSettingListRsp2)(Function_Enum.GetSettingWithPermission, New GetSettingListReq2 With {.DeviceID = "D1"})
             AssertSettings(reply)
             Assert.Equal({"True", "Selling Price"}, {reply.Permission.AllowCSNegativeQty, reply.DefaultItemUnitPrice})
             Assert.Equal(4, reply.Printing.NoOfCopySalesOrder)
@@ -310,16 +310,16 @@ Public Class MasterDataTests
     <Fact>
     Public Sub DisabledOrUnknownDeviceIsAnsweredLicenseDisable()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
-            client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = "NEW"})
+            client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = "NEW"})
             For Each device As String In {"NEW", "NOBODY"}
-                Dim items = client.Request(Of GetItemListRsp)(2, New GetItemListReq With {.DeviceID = device})
-                Dim customers = client.Request(Of GetCustomerListRsp)(4, New GetCustomerListReq With {.DeviceID = device})
+                Dim items = client.Request(Of GetItemListRsp)(Function_Enum.GetItemList, New GetItemListReq With {.DeviceID = device})
+                Dim customers = client.Request(Of GetCustomerListRsp)(Function_Enum.GetCustomerList, New GetCustomerListReq With {.DeviceID = device})
                 Assert.Empty(items.ListDetails)
                 Assert.Empty(customers.ListDetails)
-                Dim setting = client.Request(Of GetSettingListRsp)(16, New GetSettingListReq With {.DeviceID = device})
+                Dim setting = client.Request(Of GetSettingListRsp)(Function_Enum.GetSetting, New GetSettingListReq With {.DeviceID = device})
                 Assert.Equal("", setting.CompanyProfile.CompanyName)
                 Dim messages As New List(Of String) From {items.Message, customers.Message, setting.Message}
-                For Each func As Integer In {18, 25, 26}
+                For Each func As Integer In {Function_Enum.GetSettingWithCurrency, Function_Enum.GetSettingWithPrinting, Function_Enum.GetSettingWithPermission}
                     Dim reply = client.Request(Of GetSettingListRsp2)(func, New GetSettingListReq2 With {.DeviceID = device})
                     Assert.Empty(reply.Tax)
                     messages.Add(reply.Message)

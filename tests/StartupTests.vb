@@ -7,7 +7,7 @@ Public Class StartupTests
     Public Sub StartupCreatesTablesAndViewsAndListens()
         Using host As New GatewayHost("")
             Using client As FrameClient = host.Connect()
-                Assert.Equal("", client.Request(Of TestConnectionRsp)(11, New TestConnectionReq With {.Version = "1"}).Message)
+                Assert.Equal("", client.Request(Of TestConnectionRsp)(Function_Enum.TestConnection, New TestConnectionReq With {.Version = "1"}).Message)
             End Using
             Dim names As List(Of String) = host.Book.GetDataTable("select name from sqlite_master").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList()
             For Each name As String In {"Z_License", "Z_GatewaySetting", "Z_LicenseNumber", "Z_DownloadCustomerTypeSetting", "Z_DownloadItemGroupSetting",
@@ -22,7 +22,7 @@ Public Class StartupTests
     <Fact>
     Public Sub GatewayVersionIsTheProgramVersion()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
-            Dim reply = client.Request(Of GetGatewayVersionRsp)(20, New GetGatewayVersionReq With {.AppVersion = "1"})
+            Dim reply = client.Request(Of GetGatewayVersionRsp)(Function_Enum.GetGatewayVersion, New GetGatewayVersionReq With {.AppVersion = "1"})
             Assert.Equal(Reflection.Assembly.GetEntryAssembly().GetName().Version.ToString(), reply.GatewayVersion)
         End Using
     End Sub
@@ -32,12 +32,12 @@ Public Class StartupTests
         Dim stored As String = BCE.Data.DBSession.EncryptPassword("ADMIN")
         Using host As New GatewayHost(GatewayHost.SettingRow & "INSERT INTO Users VALUES ('CLERK','Clerk','" & stored & "','T'); INSERT INTO SalesAgent VALUES ('CLERK','F');"),
               client As FrameClient = host.Connect()
-            Dim ok = client.Request(Of LoginRsp)(1, New LoginReq With {.UserId = "ADMIN", .Password = stored, .DeviceId = "D1"})
+            Dim ok = client.Request(Of LoginRsp)(Function_Enum.ValidateUser, New LoginReq With {.UserId = "ADMIN", .Password = stored, .DeviceId = "D1"})
             Assert.True(ok.Valid, ok.Message)
-            Dim wrong = client.Request(Of LoginRsp)(1, New LoginReq With {.UserId = "ADMIN", .Password = "nope", .DeviceId = "D1"})
+            Dim wrong = client.Request(Of LoginRsp)(Function_Enum.ValidateUser, New LoginReq With {.UserId = "ADMIN", .Password = "nope", .DeviceId = "D1"})
             Assert.False(wrong.Valid)
             Assert.Equal("Invalid User or Password.", wrong.Message)
-            Dim clerk = client.Request(Of LoginRsp)(1, New LoginReq With {.UserId = "CLERK", .Password = stored, .DeviceId = "D1"})
+            Dim clerk = client.Request(Of LoginRsp)(Function_Enum.ValidateUser, New LoginReq With {.UserId = "CLERK", .Password = stored, .DeviceId = "D1"})
             Assert.False(clerk.Valid)
             Assert.Equal("This User NOT a Sales Agent!", clerk.Message)
         End Using
@@ -46,13 +46,13 @@ Public Class StartupTests
     <Fact>
     Public Sub GetLicenseRegistersDemoDisabledThenUpdatesVersions()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
-            Dim first = client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = "DEV-1", .Platform = "Android", .Model = "M1", .DeviceVersion = "10", .SoftwareVersion = "2.0"})
+            Dim first = client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = "DEV-1", .Platform = "Android", .Model = "M1", .DeviceVersion = "10", .SoftwareVersion = "2.0"})
             Assert.Equal("", first.Message)
             Assert.Equal("Demo", first.Digit)
             Assert.True(first.Disable)
             Assert.Equal("T", first.IsValid)
             Assert.Equal(Today, first.ExpiringDate.Date)
-            Dim second = client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = "DEV-1", .Platform = "Android", .Model = "M1", .DeviceVersion = "11", .SoftwareVersion = "2.1"})
+            Dim second = client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = "DEV-1", .Platform = "Android", .Model = "M1", .DeviceVersion = "11", .SoftwareVersion = "2.1"})
             Assert.Equal("", second.Message)
             Dim row As DataRow = host.Book.GetDataTable("select * from Z_License where DeviceID='DEV-1'").Rows(0)
             Assert.Equal("11", row("DeviceVersion"))
@@ -64,11 +64,11 @@ Public Class StartupTests
     <Fact>
     Public Sub ResetPasswordClearsFlagOfKnownDeviceOnly()
         Using host As New GatewayHost(), client As FrameClient = host.Connect()
-            client.Request(Of GetLicenseRsp)(7, New GetLicenseReq With {.DeviceID = "DEV-R"})
+            client.Request(Of GetLicenseRsp)(Function_Enum.GetLicense, New GetLicenseReq With {.DeviceID = "DEV-R"})
             host.Book.ExecuteNonQuery("update Z_License set ResetPassword='true' where DeviceID='DEV-R'")
-            Assert.True(client.Request(Of ResetPasswordRsp)(28, New ResetPasswordReq With {.DeviceID = "DEV-R"}).ResetPassowrdToFalseComplete)
+            Assert.True(client.Request(Of ResetPasswordRsp)(Function_Enum.ResetPasswordToFalse, New ResetPasswordReq With {.DeviceID = "DEV-R"}).ResetPassowrdToFalseComplete)
             Assert.False(host.Book.GetDataTable("select ResetPassword from Z_License where DeviceID='DEV-R'").Rows(0)(0))
-            Assert.False(client.Request(Of ResetPasswordRsp)(28, New ResetPasswordReq With {.DeviceID = "NOBODY"}).ResetPassowrdToFalseComplete)
+            Assert.False(client.Request(Of ResetPasswordRsp)(Function_Enum.ResetPasswordToFalse, New ResetPasswordReq With {.DeviceID = "NOBODY"}).ResetPassowrdToFalseComplete)
         End Using
     End Sub
 
