@@ -43,8 +43,7 @@ Partial Public Class Main_Frm
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.ValidateUserRsp
             obj_Message.MsgContent.SetContent(obj_LoginResp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
+            Dim obj_GWClient As GatewayServer.ClientHandler = Lobj_GatewayServer.GetClient(int_ClientId)
             If obj_LoginResp.Valid Then
                 obj_GWClient.Login(obj_LoginReq.UserId, obj_LoginReq.DeviceId)
             End If
@@ -52,52 +51,40 @@ Partial Public Class Main_Frm
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemList Then
             Dim obj_GetItemList As GetItemListReq = obj_Msg.MsgContent.GetContent(GetType(GetItemListReq))
-            Dim obj_GetItemListRsp As New GetItemListRsp
-            obj_GetItemListRsp = GetItemList(obj_GetItemList.DeviceID)
+            Dim obj_GetItemListRsp As GetItemListRsp = GetItemList(obj_GetItemList.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemListRsp
             obj_Message.MsgContent.SetContent(obj_GetItemListRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemDetails Then
-            Dim obj_GetItemList As GetItemDetailReq = obj_Msg.MsgContent.GetContent(GetType(GetItemDetailReq))
-            Dim obj_GetItemDetailRsp As New GetItemDetailRsp
-            obj_GetItemDetailRsp = GetItemDetail(obj_GetItemList.ItemCode)
+            Dim obj_GetItemDetail As GetItemDetailReq = obj_Msg.MsgContent.GetContent(GetType(GetItemDetailReq))
+            Dim obj_GetItemDetailRsp As GetItemDetailRsp = GetItemDetail(obj_GetItemDetail.ItemCode)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemDetailsRsp
             obj_Message.MsgContent.SetContent(obj_GetItemDetailRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemDetailsWithDeviceID Then
-            Dim obj_GetItemList As GetItemDetailWithDeviceIDReq = obj_Msg.MsgContent.GetContent(GetType(GetItemDetailWithDeviceIDReq))
-            Dim obj_GetItemDetailRsp As New GetItemDetailRsp
-            obj_GetItemDetailRsp = GetItemDetailWithDeviceID(obj_GetItemList.ItemCode, obj_GetItemList.DeviceID)
+            Dim obj_GetItemDetail As GetItemDetailWithDeviceIDReq = obj_Msg.MsgContent.GetContent(GetType(GetItemDetailWithDeviceIDReq))
+            Dim obj_GetItemDetailRsp As GetItemDetailRsp = GetItemDetailWithDeviceID(obj_GetItemDetail.ItemCode, obj_GetItemDetail.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemDetailsWithDeviceIDRsp
             obj_Message.MsgContent.SetContent(obj_GetItemDetailRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItems Then
 
             Dim obj_GetItemList As List(Of String) = obj_Msg.MsgContent.GetContent(GetType(List(Of String)))
-            Dim obj_GetItems As New List(Of GetItemDetailRsp)
-            obj_GetItems = GetItems(obj_GetItemList)
+            Dim obj_GetItems As List(Of GetItemDetailRsp) = GetItems(obj_GetItemList)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemsRsp
             obj_Message.MsgContent.SetContent(obj_GetItems)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemsWithDeviceID Then
 
@@ -107,46 +94,35 @@ Partial Public Class Main_Frm
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetItemsWithDeviceIDRsp
             obj_Message.MsgContent.SetContent(obj_GetItems)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomerList Then
             Dim obj_GetCustomerList As GetCustomerListReq = obj_Msg.MsgContent.GetContent(GetType(GetCustomerListReq))
-            Dim obj_GetCustomerListRsp As New GetCustomerListRsp
-            obj_GetCustomerListRsp = GetCustomerList(obj_GetCustomerList.DeviceID)
+            Dim obj_GetCustomerListRsp As GetCustomerListRsp = GetCustomerList(obj_GetCustomerList.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomerListRsp
             obj_Message.MsgContent.SetContent(obj_GetCustomerListRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustoerDetails Then
             Dim obj_GetCustomerDetailList As GetCustomerDetailReq = obj_Msg.MsgContent.GetContent(GetType(GetCustomerDetailReq))
-            Dim obj_GetCustomerDetailListRsp As New GetCustomerDetailRsp
-            obj_GetCustomerDetailListRsp = GetCustomerDetail(obj_GetCustomerDetailList.AccNo)
+            Dim obj_GetCustomerDetailListRsp As GetCustomerDetailRsp = GetCustomerDetail(obj_GetCustomerDetailList.AccNo)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustoerDetailsRsp
             obj_Message.MsgContent.SetContent(obj_GetCustomerDetailListRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomers Then
 
             Dim obj_GetCustomerList As List(Of String) = obj_Msg.MsgContent.GetContent(GetType(List(Of String)))
-            Dim obj_GetCustomers As New List(Of GetCustomerDetailRsp)
-            obj_GetCustomers = GetCustomers(obj_GetCustomerList)
+            Dim obj_GetCustomers As List(Of GetCustomerDetailRsp) = GetCustomers(obj_GetCustomerList)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomerRsp
             obj_Message.MsgContent.SetContent(obj_GetCustomers)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomersWithDeviceID Then
 
@@ -156,198 +132,151 @@ Partial Public Class Main_Frm
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomersWithDeviceIDRsp
             obj_Message.MsgContent.SetContent(obj_GetCustomersRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSetting Then
             Dim obj_GetSetting As GetSettingListReq = obj_Msg.MsgContent.GetContent(GetType(GetSettingListReq))
-            Dim obj_GetSettingRsp As New GetSettingListRsp
-            obj_GetSettingRsp = GetSetting(obj_GetSetting.DeviceID)
+            Dim obj_GetSettingRsp As GetSettingListRsp = GetSetting(obj_GetSetting.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingRsp
             obj_Message.MsgContent.SetContent(obj_GetSettingRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateSalesOrder Then
             Dim obj_SO As CreateSalesOrderReq = obj_Msg.MsgContent.GetContent(GetType(CreateSalesOrderReq))
-            Dim obj_SORsp As New CreateSalesOrderRsp
-            obj_SORsp = CreateSo(obj_SO)
+            Dim obj_SORsp As CreateSalesOrderRsp = CreateSo(obj_SO)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateSalesOrderRsp
             obj_Message.MsgContent.SetContent(obj_SORsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateCashSales Then
 
             Dim obj_CS As CreateCashSalesReq = obj_Msg.MsgContent.GetContent(GetType(CreateCashSalesReq))
-            Dim obj_CSRsp As New CreateCashSalesRsp
-            obj_CSRsp = CreateCashSales(obj_CS)
+            Dim obj_CSRsp As CreateCashSalesRsp = CreateCashSales(obj_CS)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateCashSalesRsp
             obj_Message.MsgContent.SetContent(obj_CSRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateNewCashSales Then
 
             Dim obj_CS As CreateCashSalesReq = obj_Msg.MsgContent.GetContent(GetType(CreateCashSalesReq))
-            Dim obj_CSRsp As New CreateCashSalesRsp
-            obj_CSRsp = CreateNewCashSales(obj_CS)
+            Dim obj_CSRsp As CreateCashSalesRsp = CreateNewCashSales(obj_CS)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateNewCashSalesRsp
             obj_Message.MsgContent.SetContent(obj_CSRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateARPayment Then
             Dim obj_ARPayReq As CreateARPaymentReq = obj_Msg.MsgContent.GetContent(GetType(CreateARPaymentReq))
-            Dim obj_ARPayRsp As New CreateARPaymentRsp
-            obj_ARPayRsp = CreatePaymentReceipt(obj_ARPayReq)
+            Dim obj_ARPayRsp As CreateARPaymentRsp = CreatePaymentReceipt(obj_ARPayReq)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateARPaymentRsp
             obj_Message.MsgContent.SetContent(obj_ARPayRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateCreditNote Then
 
             Dim obj_CNReq As CreditNoteReq = obj_Msg.MsgContent.GetContent(GetType(CreditNoteReq))
-            Dim obj_CNRsp As New CreditNoteRsp
-            obj_CNRsp = CreateCN(obj_CNReq)
+            Dim obj_CNRsp As CreditNoteRsp = CreateCN(obj_CNReq)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.CreateCreditNoteRsp
             obj_Message.MsgContent.SetContent(obj_CNRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetLicense Then
 
             Dim obj_GetLicense As GetLicenseReq = obj_Msg.MsgContent.GetContent(GetType(GetLicenseReq))
-            Dim obj_GetLicenseRsp As New GetLicenseRsp
-            obj_GetLicenseRsp = GetLicense(obj_GetLicense)
+            Dim obj_GetLicenseRsp As GetLicenseRsp = GetLicense(obj_GetLicense)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetLicenseRsp
             obj_Message.MsgContent.SetContent(obj_GetLicenseRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.TestConnection Then
 
             Dim obj_TestConnectionReq As TestConnectionReq = obj_Msg.MsgContent.GetContent(GetType(TestConnectionReq))
-            Dim str_Msg As String = ""
             Dim obj_TestConnectionRsp As New TestConnectionRsp
             obj_TestConnectionRsp.Message = TestConnection(obj_TestConnectionReq.Version)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.TestConnectionRsp
             obj_Message.MsgContent.SetContent(obj_TestConnectionRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomerDetailWithPriceHistory Then
             Dim obj_GetCustomerDetailList As GetCustomerDetailReq2 = obj_Msg.MsgContent.GetContent(GetType(GetCustomerDetailReq2))
-            Dim obj_GetCustomerDetailListRsp As New GetCustomerDetailRsp2
-            obj_GetCustomerDetailListRsp = GetCustomerDetailWithPriceHistory(obj_GetCustomerDetailList.AccNo)
+            Dim obj_GetCustomerDetailListRsp As GetCustomerDetailRsp2 = GetCustomerDetailWithPriceHistory(obj_GetCustomerDetailList.AccNo)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomerDetailWithPriceHistoryRsp
             obj_Message.MsgContent.SetContent(obj_GetCustomerDetailListRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingWithCurrency Then
             Dim obj_GetSetting As GetSettingListReq2 = obj_Msg.MsgContent.GetContent(GetType(GetSettingListReq2))
-            Dim obj_GetSettingRsp As New GetSettingListRsp2
-            obj_GetSettingRsp = GetSettingWithCurrency(obj_GetSetting.DeviceID)
+            Dim obj_GetSettingRsp As GetSettingListRsp2 = GetSettingWithCurrency(obj_GetSetting.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingWithCurrencyRsp
             obj_Message.MsgContent.SetContent(obj_GetSettingRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomersWithCurrencyCode Then
 
             Dim obj_GetCustomerList As List(Of String) = obj_Msg.MsgContent.GetContent(GetType(List(Of String)))
-            Dim obj_GetCustomers As New List(Of GetCustomersDetailRsp2)
-            obj_GetCustomers = GetCustomersWithCurrencyCode(obj_GetCustomerList)
+            Dim obj_GetCustomers As List(Of GetCustomersDetailRsp2) = GetCustomersWithCurrencyCode(obj_GetCustomerList)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetCustomersWithCurrencyCodeRsp
             obj_Message.MsgContent.SetContent(obj_GetCustomers)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetGatewayVersion Then
 
-            Dim obj_GetLicense As GetGatewayVersionReq = obj_Msg.MsgContent.GetContent(GetType(GetGatewayVersionReq))
-            Dim obj_GetLicenseRsp As New GetGatewayVersionRsp
-            obj_GetLicenseRsp = GetGatewayVersion(obj_GetLicense.AppVersion)
+            Dim obj_GetGatewayVersion As GetGatewayVersionReq = obj_Msg.MsgContent.GetContent(GetType(GetGatewayVersionReq))
+            Dim obj_GetGatewayVersionRsp As GetGatewayVersionRsp = GetGatewayVersion(obj_GetGatewayVersion.AppVersion)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetGatewayVersionRsp
-            obj_Message.MsgContent.SetContent(obj_GetLicenseRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            obj_Message.MsgContent.SetContent(obj_GetGatewayVersionRsp)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingWithPrinting Then
             Dim obj_GetSetting As GetSettingListReq2 = obj_Msg.MsgContent.GetContent(GetType(GetSettingListReq2))
-            Dim obj_GetSettingRsp As New GetSettingListRsp2
-            obj_GetSettingRsp = GetSettingWithPrinting(obj_GetSetting.DeviceID)
+            Dim obj_GetSettingRsp As GetSettingListRsp2 = GetSettingWithPrinting(obj_GetSetting.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingWithPrintingRsp
             obj_Message.MsgContent.SetContent(obj_GetSettingRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingWithPermission Then
             Dim obj_GetSetting As GetSettingListReq2 = obj_Msg.MsgContent.GetContent(GetType(GetSettingListReq2))
-            Dim obj_GetSettingRsp As New GetSettingListRsp2
-            obj_GetSettingRsp = GetSettingWithPermission(obj_GetSetting.DeviceID)
+            Dim obj_GetSettingRsp As GetSettingListRsp2 = GetSettingWithPermission(obj_GetSetting.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.GetSettingWithPermissionRsp
             obj_Message.MsgContent.SetContent(obj_GetSettingRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         ElseIf obj_Msg.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.ResetPasswordToFalse Then
 
-            Dim obj_GetSetting As ResetPasswordReq = obj_Msg.MsgContent.GetContent(GetType(ResetPasswordReq))
-            Dim obj_GetSettingRsp As New ResetPasswordRsp
-            obj_GetSettingRsp = UpdateResetPasswordToFalse(obj_GetSetting.DeviceID)
+            Dim obj_ResetPassword As ResetPasswordReq = obj_Msg.MsgContent.GetContent(GetType(ResetPasswordReq))
+            Dim obj_ResetPasswordRsp As ResetPasswordRsp = UpdateResetPasswordToFalse(obj_ResetPassword.DeviceID)
             Dim obj_Message = New GatewayServer.Message()
             obj_Message.MsgHeader.Version = obj_Msg.MsgHeader.Version
             obj_Message.MsgHeader.Function = GatewayServer.Message.Header.Function_Enum.ResetPasswordToFalseRsp
-            obj_Message.MsgContent.SetContent(obj_GetSettingRsp)
-            Dim obj_GWClient As GatewayServer.ClientHandler
-            obj_GWClient = Lobj_GatewayServer.GetClient(int_ClientId)
-            obj_GWClient.Send(obj_Message)
+            obj_Message.MsgContent.SetContent(obj_ResetPasswordRsp)
+            Lobj_GatewayServer.GetClient(int_ClientId).Send(obj_Message)
 
         End If
 

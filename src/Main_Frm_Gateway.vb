@@ -13,9 +13,6 @@ Partial Public Class Main_Frm
         Dim Ls_KeyString As String = ""
         Dim Ls_ProcessName As String = ""
 
-        Dim Lb_GenCN As Boolean = False
-        Dim Lb_Error As Boolean = False
-
         Dim Lobj_Return As New CreateARPaymentRsp
 
         Try
@@ -81,7 +78,6 @@ Partial Public Class Main_Frm
                                       "Model:" & .Model & vbNewLine & _
                                       "Version:" & .Version & vbNewLine & _
                                       "Receipt No:" & .ReceiptNo
-                Dim Ls_Desc As String = ""
                 Lobj_ARPayment.Description = .Remark
                 Lobj_ARPayment.DocNo2 = .ReceiptNo
                 For Li_IN As Integer = 0 To .Details.Count - 1
@@ -319,8 +315,7 @@ Partial Public Class Main_Frm
                             ' A percentage of 10 becomes 0.1 and is formatted with "p" in the
                             ' current culture, for example "10.00 %".
                             Dim Ld_Discount As Decimal = obj_CSHeader.Details(Li_IN).PercentageDiscount / 100
-                            Dim ls_Discount_String As String = Ld_Discount.ToString("p")
-                            Lobj_Detail.Discount = ls_Discount_String
+                            Lobj_Detail.Discount = Ld_Discount.ToString("p")
 
                         End If
                     End If
@@ -425,8 +420,8 @@ Partial Public Class Main_Frm
                 Dim LobjCL As BCE.AutoCount.Invoicing.Sales.CashSale.CashSaleCommand = BCE.AutoCount.Invoicing.Sales.CashSale.CashSaleCommand.Create(Lobj_DBSetting)
 
                 ' The sale is deleted only if a CS row with that number exists.
-                Dim Ldt_Debtor As DataTable = Lobj_DBSetting.GetDataTable("select * from CS where DocNo='" + SQLString(Ls_NewCSNo) + "'", False)
-                If Ldt_Debtor.Rows.Count > 0 Then
+                Dim Ldt_CashSale As DataTable = Lobj_DBSetting.GetDataTable("select * from CS where DocNo='" + SQLString(Ls_NewCSNo) + "'", False)
+                If Ldt_CashSale.Rows.Count > 0 Then
                     LobjCL.Delete(Ls_NewCSNo)
                     Lobj_Logger.LogEntry("", "Delete Cash Sales", "Delete Cash Sales " + Ls_NewCSNo, TraceEventType.Information)
 
