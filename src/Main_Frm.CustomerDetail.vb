@@ -20,7 +20,6 @@ Partial Public Class Main_Frm
     Private Function GetCustomerDetail(ByVal Str_AccNo) As GetCustomerDetailRsp
         Dim Str_LogMsg As String = ""
         Dim Str_Source As String = ""
-        Dim int_LogAppCode As Integer = 1
         Dim obj_GetCustomerDetailRsp As New GetCustomerDetailRsp
         Dim Total_Aging0 As Decimal = Decimal.Zero
         Dim Total_Aging1 As Decimal = Decimal.Zero

@@ -39,7 +39,6 @@ Partial Public Class Main_Frm
         'Total with Over 6 Month
         Dim Total6AndOver As Decimal = 0.0
 
-        Dim Lrec_Count As Integer = 1
 
         Try
 
@@ -76,9 +75,9 @@ Partial Public Class Main_Frm
             ' Aging buckets are measured as of the moment of the request, so repeated calls can
             ' move amounts between buckets.
             DebtorAgingCriteria.ReportDate = Date.Now
-            Dim creditorAging As BCE.AutoCount.ARAP.DebtorAging.DebtorAging = BCE.AutoCount.ARAP.DebtorAging.DebtorAging.Create(Lobj_DBSetting)
+            Dim debtorAging As BCE.AutoCount.ARAP.DebtorAging.DebtorAging = BCE.AutoCount.ARAP.DebtorAging.DebtorAging.Create(Lobj_DBSetting)
 
-            Dim dt_Aging As DataTable = creditorAging.Inquire(DebtorAgingCriteria)
+            Dim dt_Aging As DataTable = debtorAging.Inquire(DebtorAgingCriteria)
 
             ' Only the first aging row is read. A customer with no aging row gets zero in every
             ' bucket.

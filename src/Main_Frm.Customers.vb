@@ -22,7 +22,6 @@ Partial Public Class Main_Frm
     Private Function GetCustomers(AccNo As List(Of String)) As List(Of GetCustomerDetailRsp)
         Dim LstrMessage As String = ""
         Dim LstrModule As String = ""
-        Dim LintI As Integer = 1
         Dim Lobj_Return As New List(Of GetCustomerDetailRsp)
 
         ' These are reassigned on every pass through the loop, so no account reuses another

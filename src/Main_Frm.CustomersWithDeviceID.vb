@@ -35,7 +35,6 @@ Partial Public Class Main_Frm
     Private Function GetCustomersWithDeviceID(ByVal AccNo As List(Of String), ByVal str_DeviceID As String) As List(Of GetCustomerDetailRsp2)
         Dim str_ErrMsg As String = ""
         Dim str_ErrSource As String = ""
-        Dim i_RowNumber As Integer = 1
         Dim listCustomerDetail As New List(Of GetCustomerDetailRsp2)
         Dim dec_Aging0 As Decimal = 0.0
         Dim dec_Aging1 As Decimal = 0.0
@@ -44,9 +43,8 @@ Partial Public Class Main_Frm
         Dim dec_Aging4 As Decimal = 0.0
         Dim dec_Aging5 As Decimal = 0.0
         Dim dec_Aging6 As Decimal = 0.0
-        Dim dec_CustomerOutStanding As Decimal = 0
 
-        Dim bol_Queried As Boolean = False
+        Dim bol_SkipAging As Boolean = False
         Dim dt_Temp As New DataTable
 
         str_ErrSource = "GetCustomersWithDeviceID"
@@ -65,13 +63,13 @@ Partial Public Class Main_Frm
                 ' debtor row is then read straight from the Debtor table, and the aging buckets
                 ' keep their initial zeros for every account.
                 If dt_settings.Rows(0).Item("HasDownloadSetting") = True AndAlso dt_settings.Rows(0).Item("Aging") = False AndAlso dt_settings.Rows(0).Item("Outstanding") = False Then
-                    bol_Queried = True
+                    bol_SkipAging = True
                 End If
             End If
 
             For Each custAccountNo As String In AccNo
                 dt_Temp = Nothing
-                If bol_Queried = False Then
+                If bol_SkipAging = False Then
                     Dim loca_DebtorDataAccess As BCE.AutoCount.ARAP.Debtor.DebtorDataAccess
                     loca_DebtorDataAccess = BCE.AutoCount.ARAP.Debtor.DebtorDataAccess.Create(Lobj_DBSetting)
 

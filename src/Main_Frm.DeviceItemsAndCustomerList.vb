@@ -102,7 +102,7 @@ Partial Public Class Main_Frm
 
     Private Function GetItemsWithDeviceID(ByVal str_DeviceID As String, ByVal ItemCodes As List(Of String)) As List(Of GetItemDetailRsp)
         Dim str_ErrMsg As String = ""
-        Dim str_ItemGroup As String = ""
+        Dim str_ItemCode As String = ""
         Dim str_Method As String = ""
         Dim Str_Filter As String
         Dim ItemCodeList As List(Of String) = New List(Of String)
@@ -140,8 +140,8 @@ Partial Public Class Main_Frm
                 ItemDetailRsp.TaxType = IIf(IsDBNull(dr_Item("Taxtype")), "", dr_Item("taxType"))
                 ItemDetailRsp.Message = ""
 
-                str_ItemGroup = dr_Item("ItemCode")
-                Dim dt_ItemUOM As DataTable = Lobj_DBSetting.GetDataTable("select * from ItemUOM where ItemCode=N'" & SQLString(str_ItemGroup) & "' ")
+                str_ItemCode = dr_Item("ItemCode")
+                Dim dt_ItemUOM As DataTable = Lobj_DBSetting.GetDataTable("select * from ItemUOM where ItemCode=N'" & SQLString(str_ItemCode) & "' ")
                 For Each dr As DataRow In dt_ItemUOM.Rows
                     Dim Obj_ItemDetailCls As GetItemDetailRsp.ItemDetail_Cls = New GetItemDetailRsp.ItemDetail_Cls
                     Obj_ItemDetailCls.ItemCode = IIf(IsDBNull(dr("ItemCode")), "", dr("ItemCode"))
@@ -155,7 +155,7 @@ Partial Public Class Main_Frm
                     Dim dt_LocationDevice As DataTable = Lobj_DBSetting.GetDataTable("select Location from Z_License where DeviceID='" & SQLString(str_DeviceID) & "'")
                     If dt_LocationDevice.Rows.Count > 0 AndAlso IsDBNull(dt_LocationDevice.Rows(0)("Location")) = False AndAlso dt_LocationDevice.Rows(0)("Location") <> "" Then
                         Dim str_Location As String = dt_LocationDevice.Rows(0)("Location")
-                        Dim str_Sql2 As String = "SELECT BalQty FROM itemBalQty where Itemcode='" & SQLString(str_ItemGroup) & "' and uom ='" & SQLString(IIf(IsDBNull(dr("UOM")), "", dr("UOM"))) & "' and Location='" & SQLString(str_Location) & "'"
+                        Dim str_Sql2 As String = "SELECT BalQty FROM itemBalQty where Itemcode='" & SQLString(str_ItemCode) & "' and uom ='" & SQLString(IIf(IsDBNull(dr("UOM")), "", dr("UOM"))) & "' and Location='" & SQLString(str_Location) & "'"
                         Dim dt_ItemBalQTY As DataTable = Lobj_DBSetting.GetDataTable(str_Sql2)
                         If dt_ItemBalQTY.Rows.Count > 0 Then
                             Obj_ItemDetailCls.BalQty = dt_ItemBalQTY.Rows(0)("BalQty")
@@ -194,7 +194,6 @@ Partial Public Class Main_Frm
         Dim List_GetCustomerListRsp As List(Of GetCustomerListRsp) = New List(Of GetCustomerListRsp)
         Dim GetCustomerListRsp As GetCustomerListRsp = New GetCustomerListRsp
 
-        Dim lst_CustomerType As List(Of String) = New List(Of String)
 
         Try
             ' A disabled license returns before any logging or data access, with Message "License
@@ -212,7 +211,6 @@ Partial Public Class Main_Frm
             Lobj_Logger.LogEntry("", str_Method, str_ErrMsg, TraceEventType.Information)
             AddToList(str_ErrMsg)
 
-            Dim int_LoopRecords As Integer = 1
             Dim dt As DataTable
             Dim dt_getData As DataRow()
             Dim ssearch As SimpleSearch

@@ -13,7 +13,6 @@ Partial Public Class Main_Frm
     Private Function GetItemList(ByVal str_DeviceID As String) As GetItemListRsp
         Dim LstrDTE As String = ""
         Dim LstrLogMsg As String = ""
-        Dim LstrRSP As New List(Of GetItemListRsp)
         Dim LstrRSP_S As New GetItemListRsp
         Try
             Dim Lblr_IsDisable As Boolean
@@ -98,9 +97,9 @@ Partial Public Class Main_Frm
 
             ' Only ItemCode is sent here. The device asks for the details separately.
             For Each LdrowRSP As DataRow In LdtbRSP.Rows
-                Dim LclsItemUOM = New GetItemListRsp.GetItemListCodeRsp
-                LclsItemUOM.ItemCodes = LdrowRSP.Item("ItemCode")
-                LstrRSP_S.ListDetails.Add(LclsItemUOM)
+                Dim LclsItemCode = New GetItemListRsp.GetItemListCodeRsp
+                LclsItemCode.ItemCodes = LdrowRSP.Item("ItemCode")
+                LstrRSP_S.ListDetails.Add(LclsItemCode)
             Next
 
             LstrRSP_S.Message = ""
@@ -125,7 +124,7 @@ Partial Public Class Main_Frm
     Private Function GetItemDetail(ByVal Str_ItemCode As String) As GetItemDetailRsp
         Dim LstrDTE As String = ""
         Dim LstrLogMsg As String = ""
-        Dim LstrRSP As New GetItemDetailRsp
+        Dim LclsRSP As New GetItemDetailRsp
 
         Try
 
@@ -141,14 +140,14 @@ Partial Public Class Main_Frm
 
             ' IIf evaluates both branches. Reading the column twice is harmless, but a branch that
             ' could throw would not be guarded by the IsDBNull test.
-            LstrRSP.ItemCode = IIf(IsDBNull(LdtbRSP.Rows(0).Item("ItemCode")) = True, "", LdtbRSP.Rows(0).Item("ItemCode"))
-            LstrRSP.Description = IIf(IsDBNull(LdtbRSP.Rows(0).Item("Description")) = True, "", LdtbRSP.Rows(0).Item("Description"))
-            LstrRSP.Desc2 = IIf(IsDBNull(LdtbRSP.Rows(0).Item("Desc2")) = True, "", LdtbRSP.Rows(0).Item("Desc2"))
-            LstrRSP.ItemGroup = IIf(IsDBNull(LdtbRSP.Rows(0).Item("ItemGroup")) = True, "", LdtbRSP.Rows(0).Item("ItemGroup"))
-            LstrRSP.ItemType = IIf(IsDBNull(LdtbRSP.Rows(0).Item("ItemType")) = True, "", LdtbRSP.Rows(0).Item("ItemType"))
-            LstrRSP.SalesUOM = IIf(IsDBNull(LdtbRSP.Rows(0).Item("SalesUOM")) = True, "", LdtbRSP.Rows(0).Item("SalesUOM"))
-            LstrRSP.TaxType = IIf(IsDBNull(LdtbRSP.Rows(0).Item("TaxType")) = True, "", LdtbRSP.Rows(0).Item("TaxType"))
-            LstrRSP.Message = ""
+            LclsRSP.ItemCode = IIf(IsDBNull(LdtbRSP.Rows(0).Item("ItemCode")) = True, "", LdtbRSP.Rows(0).Item("ItemCode"))
+            LclsRSP.Description = IIf(IsDBNull(LdtbRSP.Rows(0).Item("Description")) = True, "", LdtbRSP.Rows(0).Item("Description"))
+            LclsRSP.Desc2 = IIf(IsDBNull(LdtbRSP.Rows(0).Item("Desc2")) = True, "", LdtbRSP.Rows(0).Item("Desc2"))
+            LclsRSP.ItemGroup = IIf(IsDBNull(LdtbRSP.Rows(0).Item("ItemGroup")) = True, "", LdtbRSP.Rows(0).Item("ItemGroup"))
+            LclsRSP.ItemType = IIf(IsDBNull(LdtbRSP.Rows(0).Item("ItemType")) = True, "", LdtbRSP.Rows(0).Item("ItemType"))
+            LclsRSP.SalesUOM = IIf(IsDBNull(LdtbRSP.Rows(0).Item("SalesUOM")) = True, "", LdtbRSP.Rows(0).Item("SalesUOM"))
+            LclsRSP.TaxType = IIf(IsDBNull(LdtbRSP.Rows(0).Item("TaxType")) = True, "", LdtbRSP.Rows(0).Item("TaxType"))
+            LclsRSP.Message = ""
 
             Dim LstrKey As String = Str_ItemCode
 
@@ -164,7 +163,7 @@ Partial Public Class Main_Frm
                 LclsItemUOM.SalesUOM = IIf(IsDBNull(RowDTL.Item("UOM")) = True, 0, RowDTL.Item("UOM"))
                 LclsItemUOM.BalQty = IIf(IsDBNull(RowDTL.Item("BalQty")) = True, 0, RowDTL.Item("BalQty"))
 
-                LstrRSP.Details.Add(LclsItemUOM)
+                LclsRSP.Details.Add(LclsItemUOM)
             Next
 
         Catch ex As Exception
@@ -172,9 +171,9 @@ Partial Public Class Main_Frm
             AddToList(LstrLogMsg)
             Lobj_Logger.LogEntry("", LstrDTE, LstrLogMsg, Diagnostics.TraceEventType.Error)
             Lobj_Logger.LogException("", LstrDTE, ex)
-            LstrRSP.Message = LstrLogMsg
+            LclsRSP.Message = LstrLogMsg
         End Try
-        Return LstrRSP
+        Return LclsRSP
     End Function
 
     ''' <summary>
@@ -195,7 +194,7 @@ Partial Public Class Main_Frm
         ' Join with "','" and the outer quotes give, for A and B, in('A','B'). An empty list gives
         ' in(''), which matches only an empty item code.
         Dim List_Item As String = String.Join("','", ItemCodes.ToArray())
-        Dim LstrRSP As New List(Of GetItemDetailRsp)
+        Dim LlstRSP As New List(Of GetItemDetailRsp)
         Try
 
             LstrDTE = "GetItems"
@@ -209,16 +208,16 @@ Partial Public Class Main_Frm
             LdtbRSP = Lobj_DBSetting.GetDataTable(LstrSQL)
 
             For Each drInfo As DataRow In LdtbRSP.Rows
-                Dim LdrRSP As New GetItemDetailRsp()
+                Dim LclsRSP As New GetItemDetailRsp()
 
-                LdrRSP.ItemCode = drInfo.Item("ItemCode")
-                LdrRSP.Description = IIf(IsDBNull(drInfo.Item("Description")) = True, "", drInfo.Item("Description"))
-                LdrRSP.Desc2 = IIf(IsDBNull(drInfo.Item("Desc2")) = True, "", drInfo.Item("Desc2"))
-                LdrRSP.ItemGroup = IIf(IsDBNull(drInfo.Item("ItemGroup")) = True, "", drInfo.Item("ItemGroup"))
-                LdrRSP.ItemType = IIf(IsDBNull(drInfo.Item("ItemType")) = True, "", drInfo.Item("ItemType"))
-                LdrRSP.SalesUOM = IIf(IsDBNull(drInfo.Item("SalesUOM")) = True, "", drInfo.Item("SalesUOM"))
-                LdrRSP.TaxType = IIf(IsDBNull(drInfo.Item("Taxtype")) = True, "", drInfo.Item("taxType"))
-                LdrRSP.Message = ""
+                LclsRSP.ItemCode = drInfo.Item("ItemCode")
+                LclsRSP.Description = IIf(IsDBNull(drInfo.Item("Description")) = True, "", drInfo.Item("Description"))
+                LclsRSP.Desc2 = IIf(IsDBNull(drInfo.Item("Desc2")) = True, "", drInfo.Item("Desc2"))
+                LclsRSP.ItemGroup = IIf(IsDBNull(drInfo.Item("ItemGroup")) = True, "", drInfo.Item("ItemGroup"))
+                LclsRSP.ItemType = IIf(IsDBNull(drInfo.Item("ItemType")) = True, "", drInfo.Item("ItemType"))
+                LclsRSP.SalesUOM = IIf(IsDBNull(drInfo.Item("SalesUOM")) = True, "", drInfo.Item("SalesUOM"))
+                LclsRSP.TaxType = IIf(IsDBNull(drInfo.Item("Taxtype")) = True, "", drInfo.Item("taxType"))
+                LclsRSP.Message = ""
 
                 ' The code taken from the row, not the requested code, is used for the UOM lookup
                 ' so that it matches the database's own spelling.
@@ -234,9 +233,9 @@ Partial Public Class Main_Frm
                     LclsItemUOM.SalesUOM = IIf(IsDBNull(RowDTL.Item("UOM")) = True, "", RowDTL.Item("UOM"))
                     LclsItemUOM.BalQty = IIf(IsDBNull(RowDTL.Item("BalQty")) = True, 0, RowDTL.Item("BalQty"))
 
-                    LdrRSP.Details.Add(LclsItemUOM)
+                    LclsRSP.Details.Add(LclsItemUOM)
                 Next
-                LstrRSP.Add(LdrRSP)
+                LlstRSP.Add(LclsRSP)
             Next
 
         Catch ex As Exception
@@ -248,10 +247,10 @@ Partial Public Class Main_Frm
             Lobj_Logger.LogEntry("", LstrDTE, LstrLogMsg, Diagnostics.TraceEventType.Error)
             Lobj_Logger.LogException("", LstrDTE, ex)
             errRSP.Message = LstrLogMsg
-            LstrRSP.Add(errRSP)
+            LlstRSP.Add(errRSP)
 
         End Try
-        Return LstrRSP
+        Return LlstRSP
     End Function
 
 #End Region
