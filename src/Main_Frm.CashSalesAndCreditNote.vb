@@ -15,7 +15,6 @@ Partial Public Class Main_Frm
         Dim S_log As String = ""
         Dim S_FunctionName As String = ""
         Dim Lobj_RS As New CreateCashSalesRsp
-        Dim S_CSNo As String = ""
         Try
             ' A disabled device gets only the "License Disable" message. No document is created
             ' and nothing is logged.
@@ -33,8 +32,7 @@ Partial Public Class Main_Frm
 
             AddToList(S_log)
 
-            Dim obj_CSCmd As CashSaleCommand = CashSaleCommand.Create(Lobj_DBSetting)
-            Dim obj_CS As CashSale = obj_CSCmd.AddNew
+            Dim obj_CS As CashSale = CashSaleCommand.Create(Lobj_DBSetting).AddNew
             S_log = "Debtor Code:" + obj_CSHeader.AccNo + ",Payment Method:" + obj_CSHeader.PaymentMethod + ",RefDocNo:" + obj_CSHeader.CSNo
             Lobj_Logger.LogEntry("", S_FunctionName, S_log, TraceEventType.Information)
 
@@ -57,8 +55,7 @@ Partial Public Class Main_Frm
                 ' The agent is applied only when the device's Z_License row exists and has a
                 ' non-empty Agent. Otherwise the document keeps whatever AddNew gave it.
                 If Ldt_Staff.Rows.Count > 0 AndAlso Not IsDBNull(Ldt_Staff.Rows(0)("Agent")) AndAlso Ldt_Staff.Rows(0)("Agent") <> "" Then
-                    Dim S_Agent As String = Ldt_Staff.Rows(0)("Agent")
-                    obj_CS.Agent = S_Agent
+                    obj_CS.Agent = Ldt_Staff.Rows(0)("Agent")
                 End If
 
                 ' A positive percentage takes precedence and the amount discount is then ignored.
@@ -80,16 +77,14 @@ Partial Public Class Main_Frm
                     obj_CS.PaymentMode = CShort(4)
                 End If
 
-                Dim Ldt_Staff2 As DataTable = Lobj_DBSetting.GetDataTable("select Location from Z_License where DeviceID='" & SQLString(obj_CSHeader.DeviceID) & "'", False)
-                If Ldt_Staff2.Rows.Count > 0 AndAlso Not IsDBNull(Ldt_Staff2.Rows(0)("Location")) AndAlso Ldt_Staff2.Rows(0)("Location") <> "" Then
-                    Dim S_Location As String = Ldt_Staff2.Rows(0)("Location")
-                    obj_CS.SalesLocation = S_Location
+                Dim Ldt_Location As DataTable = Lobj_DBSetting.GetDataTable("select Location from Z_License where DeviceID='" & SQLString(obj_CSHeader.DeviceID) & "'", False)
+                If Ldt_Location.Rows.Count > 0 AndAlso Not IsDBNull(Ldt_Location.Rows(0)("Location")) AndAlso Ldt_Location.Rows(0)("Location") <> "" Then
+                    obj_CS.SalesLocation = Ldt_Location.Rows(0)("Location")
                 End If
 
 
                 Dim obj_Reg As DBRegistry = DBRegistry.Create(Lobj_DBSetting)
-                Dim obj_TaxType As New UseTaxType()
-                Dim LB_GstEnable As Boolean = obj_Reg.GetBoolean(obj_TaxType)
+                Dim LB_GstEnable As Boolean = obj_Reg.GetBoolean(New UseTaxType())
 
                 S_log = "Gst Enable:" + LB_GstEnable.ToString
                 Lobj_Logger.LogEntry("", S_FunctionName, S_log, TraceEventType.Information)
@@ -134,8 +129,7 @@ Partial Public Class Main_Frm
                         ' format, so 10 becomes 0.1. It is written with the current culture's
                         ' percent pattern and two decimals.
                         Dim LN_DiscPercent As Decimal = .Details(i).PercentageDiscount / 100
-                        Dim S_DiscPercent As String = LN_DiscPercent.ToString("p")
-                        obj_CSDT.Discount = S_DiscPercent
+                        obj_CSDT.Discount = LN_DiscPercent.ToString("p")
                     End If
 
                     ' The FOC quantity is set only for positive values.
@@ -152,17 +146,15 @@ Partial Public Class Main_Frm
             ' number is returned.
             obj_CS.Save()
 
-            S_CSNo = obj_CS.DocNo.ToString
-
-            AutoCountNotification("Generate New CS No: " + obj_CS.DocNo.ToString + "", "Generate New CS with " + obj_CSHeader.Details.Count.ToString + " CS Lines")
+            AutoCountNotification("Generate New CS No: " + obj_CS.DocNo + "", "Generate New CS with " + obj_CSHeader.Details.Count.ToString + " CS Lines")
 
             S_FunctionName = "CreateCashSales"
-            S_log = "Result : OK, DocNo : " + obj_CS.DocNo.ToString
+            S_log = "Result : OK, DocNo : " + obj_CS.DocNo
             Lobj_Logger.LogEntry("", S_FunctionName, S_log, TraceEventType.Information)
 
             AddToList(S_log)
 
-            Lobj_RS.AutocountCsNo = obj_CS.DocNo.ToString
+            Lobj_RS.AutocountCsNo = obj_CS.DocNo
             Lobj_RS.Message = ""
             Return Lobj_RS
         Catch ex As Exception
@@ -252,8 +244,7 @@ Partial Public Class Main_Frm
 
                 Dim Ldt_Staff As DataTable = Lobj_DBSetting.GetDataTable("select Agent from Z_License where DeviceID='" & SQLString(.DeviceID) & "'", False)
                 If Ldt_Staff.Rows.Count > 0 AndAlso Not IsDBNull(Ldt_Staff.Rows(0)("Agent")) AndAlso Ldt_Staff.Rows(0)("Agent") <> "" Then
-                    Dim S_Agent As String = Ldt_Staff.Rows(0)("Agent")
-                    obj_CN.Agent = S_Agent
+                    obj_CN.Agent = Ldt_Staff.Rows(0)("Agent")
                 End If
 
                 ' A positive percentage takes precedence. Otherwise the amount is stored negated,
@@ -266,11 +257,10 @@ Partial Public Class Main_Frm
                 End If
 
                 Dim obj_Reg As DBRegistry = DBRegistry.Create(Lobj_DBSetting)
-                Dim obj_TaxType As New UseTaxType()
-                Dim LB_GstEnable As Boolean = obj_Reg.GetBoolean(obj_TaxType)
+                Dim LB_GstEnable As Boolean = obj_Reg.GetBoolean(New UseTaxType())
 
                 ' The location lookup runs once, and the same value goes to every line.
-                Dim Ldt_Staff2 As DataTable = Lobj_DBSetting.GetDataTable("select Location from Z_License where DeviceID='" & SQLString(obj_CNHeader.DeviceID) & "'", False)
+                Dim Ldt_Location As DataTable = Lobj_DBSetting.GetDataTable("select Location from Z_License where DeviceID='" & SQLString(obj_CNHeader.DeviceID) & "'", False)
 
                 For i = 0 To .Details.Count - 1
                     obj_CNDT = obj_CN.AddDetail
@@ -300,8 +290,7 @@ Partial Public Class Main_Frm
                         obj_CNDT.Discount = ""
                     Else 'is percentage 
                         Dim LN_DiscPercent As Decimal = .Details(i).PercentageDiscount / 100
-                        Dim S_DiscPercent As String = LN_DiscPercent.ToString("p")
-                        obj_CNDT.Discount = S_DiscPercent
+                        obj_CNDT.Discount = LN_DiscPercent.ToString("p")
                     End If
 
                     If .Details(i).Foc > 0 Then
@@ -310,9 +299,8 @@ Partial Public Class Main_Frm
 
                     ' Credit notes set the location on each line, not on the header as cash sales
                     ' do. An empty or missing Location leaves the line unchanged.
-                    If Ldt_Staff2.Rows.Count > 0 AndAlso Not IsDBNull(Ldt_Staff2.Rows(0)("Location")) AndAlso Ldt_Staff2.Rows(0)("Location") <> "" Then
-                        Dim S_Location As String = Ldt_Staff2.Rows(0)("Location")
-                        obj_CNDT.Location = S_Location
+                    If Ldt_Location.Rows.Count > 0 AndAlso Not IsDBNull(Ldt_Location.Rows(0)("Location")) AndAlso Ldt_Location.Rows(0)("Location") <> "" Then
+                        obj_CNDT.Location = Ldt_Location.Rows(0)("Location")
                     End If
                     S_log = "Item Code:" & .Details(i).ItemCode & ",UOM:" & .Details(i).SalesUOM & ",Qty:" & .Details(i).Qty & ",Unit Price:" & .Details(i).Price & ",Tax Type:" & .Details(i).TaxType
                     Lobj_Logger.LogEntry("", S_FunctionName, S_log, TraceEventType.Information)
@@ -322,17 +310,17 @@ Partial Public Class Main_Frm
 
             obj_CN.Save()
 
-            AutoCountNotification("Generate New CN No: " + obj_CN.DocNo.ToString + "", "Genearte CN with " + obj_CNHeader.Details.Count.ToString + " CN Lines")
+            AutoCountNotification("Generate New CN No: " + obj_CN.DocNo + "", "Genearte CN with " + obj_CNHeader.Details.Count.ToString + " CN Lines")
 
 
             S_FunctionName = "CreateCN"
-            S_log = "Result : OK, DocNo : " + obj_CN.DocNo.ToString
+            S_log = "Result : OK, DocNo : " + obj_CN.DocNo
             Lobj_Logger.LogEntry("", S_FunctionName, S_log, TraceEventType.Information)
 
 
             AddToList(S_log)
 
-            lob_rs.AutocountCNNo = obj_CN.DocNo.ToString
+            lob_rs.AutocountCNNo = obj_CN.DocNo
             lob_rs.Message = ""
             Return lob_rs
         Catch ex As Exception

@@ -48,10 +48,7 @@ Partial Public Class Main_Frm
 
         Lobj_ReturnResult = New GetSettingListRsp
 
-        Dim Lst_TaxList As New List(Of GetSettingListRsp.Tax_Cls)
-
-        Dim lstr_byte As String = ""
-        Dim Lbyte_Default As Byte() = System.Text.Encoding.ASCII.GetBytes(lstr_byte)
+        Dim Lbyte_Default As Byte() = System.Text.Encoding.ASCII.GetBytes("")
         Try
             Dim Lblnbol_IsDisable As Boolean
 
@@ -118,7 +115,6 @@ Partial Public Class Main_Frm
                 LTax_dflt.TaxType = LdrRow_Tax("TaxType")
                 LTax_dflt.Percentage = IIf(IsDBNull(LdrRow_Tax("TaxRate")), 0, LdrRow_Tax("TaxRate"))
                 LTax_dflt.IsDefault = IIf(IsDBNull(LdrRow_Tax("IsDefault")), "", LdrRow_Tax("IsDefault"))
-                Lst_TaxList.Add(LTax_dflt)
                 Lobj_ReturnResult.Tax.Add(LTax_dflt)
             Next
             Ldt_Tax = Lobj_DBSetting.GetDataTable("select DisplayTerm,Terms from Terms ", False)
@@ -174,12 +170,10 @@ Partial Public Class Main_Frm
         Dim Lstr_Method As String = ""
         Dim LFo_Return_Result As New CreateSalesOrderRsp
         Dim SalesOrderDetail As BCE.AutoCount.Invoicing.Sales.SalesOrder.SalesOrderDetail
-        Dim Lstr_DisplayValue As String
         Dim Lidx As Integer
         Dim Lintbol_UseTaxType As Boolean
         Dim Lobj_Dbreg As BCE.Data.DBRegistry
         Dim Lobj_Dbreg_id As BCE.Data.BaseRegistryID
-        Dim AgentName As String
 
         Dim Lobj_dt_AgentCode As DataTable
 
@@ -245,8 +239,7 @@ Partial Public Class Main_Frm
             ' exists and Agent is non-empty; otherwise this code leaves Agent untouched.
             Lobj_dt_AgentCode = Lobj_DBSetting.GetDataTable("select Agent from Z_License where DeviceID='" + SQLString(Item.DeviceID) + "'", False)
             If Lobj_dt_AgentCode.Rows.Count > 0 AndAlso Not IsDBNull(Lobj_dt_AgentCode.Rows(0)("Agent")) AndAlso Lobj_dt_AgentCode.Rows(0)("Agent") <> "" Then
-                AgentName = Lobj_dt_AgentCode.Rows(0)("Agent")
-                LobjSOMst.Agent = AgentName
+                LobjSOMst.Agent = Lobj_dt_AgentCode.Rows(0)("Agent")
 
             End If
 
@@ -305,8 +298,7 @@ Partial Public Class Main_Frm
                 Else
                     Ldecimal_DiscPercent = obj_SoHeader.Details(Lidx).PercentageDiscount / 100
 
-                    Lstr_DisplayValue = Ldecimal_DiscPercent.ToString("p")
-                    SalesOrderDetail.Discount = Lstr_DisplayValue
+                    SalesOrderDetail.Discount = Ldecimal_DiscPercent.ToString("p")
                 End If
                 ' FOCQty is only written for a positive Foc, so zero or negative values leave the
                 ' line's own value.
@@ -333,13 +325,13 @@ Partial Public Class Main_Frm
             LobjSOMst.Save()
             ' DocNo is read only after Save, since the number is assigned when the document is
             ' saved.
-            AutoCountNotification("Generate New SO No: " + LobjSOMst.DocNo.ToString + "", "Generate New SO with " + obj_SoHeader.Details.Count.ToString + " SO Lines")
+            AutoCountNotification("Generate New SO No: " + LobjSOMst.DocNo + "", "Generate New SO with " + obj_SoHeader.Details.Count.ToString + " SO Lines")
             Lstr_Method = "CreateSo"
 
-            Lstr_LogMsg = "Result : OK, DocNo : " & LobjSOMst.DocNo.ToString
+            Lstr_LogMsg = "Result : OK, DocNo : " & LobjSOMst.DocNo
             Lobj_Logger.LogEntry("", Lstr_Method, Lstr_LogMsg, TraceEventType.Information)
             AddToList(Lstr_LogMsg)
-            LFo_Return_Result.AutocountSoNo = LobjSOMst.DocNo.ToString
+            LFo_Return_Result.AutocountSoNo = LobjSOMst.DocNo
             LFo_Return_Result.Message = ""
             Return LFo_Return_Result
 

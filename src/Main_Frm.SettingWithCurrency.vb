@@ -33,7 +33,7 @@ Partial Public Class Main_Frm
 
     'AutoCount
 
-#Region "1) GetSetting"
+#Region "GetSetting"
     ''' <summary>
     ''' Builds the settings response for one device and never throws. A disabled device gets only
     ''' Message "License Disable". A failure part way returns whatever was filled before it, with
@@ -46,16 +46,11 @@ Partial Public Class Main_Frm
         Dim str_Title As String = ""
         Dim obj_Rsp As New GetSettingListRsp2
 
-        'Tax
-        Dim obj_TaxClsList As List(Of GetSettingListRsp2.Tax_Cls2)
-        Dim obj_TaxList As List(Of DataRow) = New List(Of DataRow)
-        obj_TaxClsList = New List(Of GetSettingListRsp2.Tax_Cls2)
-
-        Dim str_Logo As String = ""
-        Dim arrbyt_Logo() As Byte
+        Dim str_Empty As String = ""
+        Dim arrbyt_EmptyLogo() As Byte
         ' An empty string encodes to a zero-length array, so a null Logo column gives an empty
         ' array and Logo is never Nothing.
-        arrbyt_Logo = System.Text.Encoding.ASCII.GetBytes(str_Logo)
+        arrbyt_EmptyLogo = System.Text.Encoding.ASCII.GetBytes(str_Empty)
 
         Dim str_CompanyName As String
         Dim str_RegisterNo As String
@@ -116,7 +111,7 @@ Partial Public Class Main_Frm
                 str_TaxRegisterNo = IIf(IsDBNull(dt_AC.Rows(0)("TaxRegisterNo")) = True, "", dt_AC.Rows(0)("TaxRegisterNo"))
                 ' Requires the Logo column to hold binary data; any other type fails this cast and
                 ' is handled by the Catch.
-                Dim arrbyt_ProfileLogo() As Byte = CType(IIf(IsDBNull(dt_AC.Rows(0)("Logo")) = True, arrbyt_Logo, dt_AC.Rows(0)("Logo")), Byte())
+                Dim arrbyt_ProfileLogo() As Byte = CType(IIf(IsDBNull(dt_AC.Rows(0)("Logo")) = True, arrbyt_EmptyLogo, dt_AC.Rows(0)("Logo")), Byte())
 
                 obj_Rsp.CompanyProfile.CompanyName = str_CompanyName
                 obj_Rsp.CompanyProfile.RegisterNo = str_RegisterNo

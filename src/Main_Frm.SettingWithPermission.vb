@@ -25,9 +25,8 @@ Partial Public Class Main_Frm
 
         Dim Lobj_Rsp As New GetSettingListRsp2
 
-        Dim str_Empty As String = ""
         ' A zero-length array, so a company without a logo still sends a non-null Logo.
-        Dim byt_EmptyLogo() As Byte = System.Text.Encoding.ASCII.GetBytes(str_Empty)
+        Dim byt_EmptyLogo() As Byte = System.Text.Encoding.ASCII.GetBytes("")
 
         Try
             'Check Disable License
@@ -93,7 +92,6 @@ Partial Public Class Main_Frm
             'End Company Profile
             'Tax
             Dim dt_Tax As DataTable = Lobj_DBSetting.GetDataTable("select * from TaxType where SupplyPurchase = 'S'", False)
-            Dim Lstr_Tax As New List(Of GetSettingListRsp2.Tax_Cls2)
             For Each Lrow_Tax As DataRow In dt_Tax.Rows
                 Dim Lobj_Tax As New GetSettingListRsp2.Tax_Cls2
                 Lobj_Tax.TaxType = Lrow_Tax("TaxType")
@@ -101,7 +99,6 @@ Partial Public Class Main_Frm
                 Lobj_Tax.Percentage = IIf(IsDBNull(Lrow_Tax("TaxRate")) = True, 0, Lrow_Tax("TaxRate"))
                 Lobj_Tax.IsDefault = IIf(IsDBNull(Lrow_Tax("IsDefault")) = True, "", Lrow_Tax("IsDefault"))
 
-                Lstr_Tax.Add(Lobj_Tax)
                 Lobj_Rsp.Tax.Add(Lobj_Tax)
             Next
             'End Tax

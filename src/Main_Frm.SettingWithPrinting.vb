@@ -38,10 +38,7 @@ Partial Public Class Main_Frm
         Dim strMessage As String = ""
         strFunction = ""
         objRsp = New GetSettingListRsp2()
-        Dim lstTax As List(Of GetSettingListRsp2.Tax_Cls2)
-        lstTax = New List(Of GetSettingListRsp2.Tax_Cls2)()
-        Dim strEmpty As String = ""
-        bytEmptyLogo = System.Text.Encoding.ASCII.GetBytes(strEmpty)
+        bytEmptyLogo = System.Text.Encoding.ASCII.GetBytes("")
         Dim strAddress1, strAddress2, strAddress3, strAddress4, strCompanyName As String
         Dim dtProfile, dtCurrency As DataTable
         Dim strFax1 As String
@@ -126,7 +123,6 @@ Partial Public Class Main_Frm
                 objTax.TaxType = CStr(drTax("TaxType"))
                 objTax.Percentage = CDec(IIf(IsDBNull(drTax("TaxRate")), 0, drTax("TaxRate")))
                 objTax.IsDefault = CStr(IIf(IsDBNull(drTax("IsDefault")), "", drTax("IsDefault")))
-                lstTax.Add(objTax)
                 objRsp.Tax.Add(objTax)
             Next
 
