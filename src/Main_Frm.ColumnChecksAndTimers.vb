@@ -33,7 +33,7 @@ Partial Public Class Main_Frm
         Try
             Dim str_SQL As String = ""
             Dim int_Result As Integer = 0
-            Dim dt_This As New DataTable
+            Dim dt_This As DataTable
             Dim int_Count As Integer = 0
 
             ' TABLE_NAME is matched without a schema, so a Z_License table in any schema counts as
@@ -81,7 +81,7 @@ Partial Public Class Main_Frm
         Try
             Dim str_SQL As String = ""
             Dim int_Result As Integer = 0
-            Dim dt_This As New DataTable
+            Dim dt_This As DataTable
             Dim int_Count As Integer = 0
 
             str_SQL = "SELECT Count(*) FROM information_schema.COLUMNS WHERE TABLE_NAME = 'Z_License' AND COLUMN_NAME = 'ResetPassword'"
@@ -122,7 +122,7 @@ Partial Public Class Main_Frm
         Try
             Dim str_SQL As String = ""
             Dim int_Result As Integer = 0
-            Dim dt_This As New DataTable
+            Dim dt_This As DataTable
             Dim int_Count As Integer = 0
 
             str_SQL = "SELECT Count(*) FROM information_schema.COLUMNS WHERE TABLE_NAME = 'Z_GatewaySetting' AND COLUMN_NAME = 'DefaultUnitPrice'"
@@ -160,7 +160,7 @@ Partial Public Class Main_Frm
         Try
             Dim str_SQL As String = ""
             Dim int_Result As Integer = 0
-            Dim dt_This As New DataTable
+            Dim dt_This As DataTable
             Dim int_Count As Integer = 0
 
             str_SQL = "SELECT Count(*) FROM information_schema.COLUMNS WHERE TABLE_NAME = 'Z_GatewaySetting' AND COLUMN_NAME = 'CheckDuplicate'"
@@ -387,8 +387,7 @@ Partial Public Class Main_Frm
 
     Private Sub DownloadSettingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DownloadSettingToolStripMenuItem.Click
         Dim frm As New DownloadSettings_Frm
-        Dim DeviceId As String = DataGridView_License.SelectedRows.Item(0).Cells.Item(0).Value.ToString
-        frm.str_DeviceId = DeviceId
+        frm.str_DeviceId = DataGridView_License.SelectedRows.Item(0).Cells.Item(0).Value.ToString
         frm.Lobj_DBSetting = Lobj_DBSetting
         ' One download-setting object is shared across all devices. The form's result replaces it
         ' only when the form leaves it non-null.

@@ -19,8 +19,8 @@ Partial Public Class Main_Frm
     Private Function GetCustomersWithCurrencyCode(ByVal AccNo As List(Of String)) As List(Of GetCustomersDetailRsp2)
 
 
-        Dim str_Customerlist As String = ""
-        Dim str_FunctionName As String = ""
+        Dim str_Detail As String = "Download Customers"
+        Dim str_FunctionName As String = "GetCustomers"
         Dim Customersdetail As New List(Of GetCustomersDetailRsp2)
         Dim tmpTable As DataTable
         Dim SOAging0, SOAging1, SOAging2, SOAging3, SOAging4, SOAging5, SOAging6 As Decimal
@@ -34,11 +34,9 @@ Partial Public Class Main_Frm
         SOAging5 = 0
         SOAging6 = 0
 
-        str_FunctionName = "GetCustomers"
-        str_Customerlist = "Download Customers"
-        Lobj_Logger.LogEntry("", str_FunctionName, str_Customerlist, TraceEventType.Information)
+        Lobj_Logger.LogEntry("", str_FunctionName, str_Detail, TraceEventType.Information)
 
-        AddToList(str_Customerlist)
+        AddToList(str_Detail)
 
 
         Try
@@ -46,10 +44,10 @@ Partial Public Class Main_Frm
             For Each item_AccNo As String In AccNo
 
                 Dim Debtor As DebtorDataAccess = DebtorDataAccess.Create(Lobj_DBSetting)
-                Dim no As New DebtorSearchCriteria(Lobj_DBSetting)
-                no.AccNo = item_AccNo
+                Dim DebtorCriteria As New DebtorSearchCriteria(Lobj_DBSetting)
+                DebtorCriteria.AccNo = item_AccNo
                 tmpTable = Debtor.LoadDebtorData({"AccNo", "Outstanding", "CompanyName", "CreditLimit", "DebtorType", "DisplayTerm", "IsActive", "OverdueLimit", "SalesAgent", "Phone1", "Phone2", "Fax1", "Fax2", _
-                                                                  "Address1", "Address2", "Address3", "Address4", "DeliverAddr1", "DeliverAddr2", "DeliverAddr3", "DeliverAddr4", "Attention", "EmailAddress"}, no)
+                                                                  "Address1", "Address2", "Address3", "Address4", "DeliverAddr1", "DeliverAddr2", "DeliverAddr3", "DeliverAddr4", "Attention", "EmailAddress"}, DebtorCriteria)
                 ' Walks backwards because RemoveAt shifts the rows after it. Going backwards keeps
                 ' the indexes still to visit valid. Only rows whose AccNo equals the requested one
                 ' survive, so Rows(0) below is that debtor.
@@ -62,13 +60,13 @@ Partial Public Class Main_Frm
                 tmpTable.AcceptChanges()
                 tmpTable_debtor = Lobj_DBSetting.GetDataTable("SELECT CurrencyCode,AccNo FROM [Debtor]where AccNo='" + SQLString(item_AccNo) + "'", False)
 
-                Dim AgingNo As New BCE.AutoCount.ARAP.DebtorAging.DebtorAgingCriteria()
-                AgingNo.DebtorFilter.ByOne(item_AccNo)
+                Dim AgingCriteria As New BCE.AutoCount.ARAP.DebtorAging.DebtorAgingCriteria()
+                AgingCriteria.DebtorFilter.ByOne(item_AccNo)
                 ' Aging buckets are worked out as of the moment of each call, so repeated calls
                 ' can differ.
-                AgingNo.ReportDate = DateTime.Now
+                AgingCriteria.ReportDate = DateTime.Now
                 Dim dataAccess As BCE.AutoCount.ARAP.DebtorAging.DebtorAging = BCE.AutoCount.ARAP.DebtorAging.DebtorAging.Create(Lobj_DBSetting)
-                Dim tmpAging As DataTable = dataAccess.Inquire(AgingNo)
+                Dim tmpAging As DataTable = dataAccess.Inquire(AgingCriteria)
                 If tmpAging.Rows.Count > 0 Then
                     SOAging0 = tmpAging.Rows(0).Item("Aging0")
                     SOAging1 = tmpAging.Rows(0).Item("Aging1")
@@ -134,12 +132,12 @@ Partial Public Class Main_Frm
             ' matching debtor lands here too, because Rows(0) throws.
             Dim tmpcustomerdetail As New GetCustomersDetailRsp2()
 
-            str_Customerlist = ex.Message
+            str_Detail = ex.Message
 
-            AddToList(str_Customerlist)
-            Lobj_Logger.LogEntry("", str_FunctionName, str_Customerlist, TraceEventType.Error)
+            AddToList(str_Detail)
+            Lobj_Logger.LogEntry("", str_FunctionName, str_Detail, TraceEventType.Error)
             Lobj_Logger.LogException("", str_FunctionName, ex)
-            tmpcustomerdetail.Message = str_Customerlist
+            tmpcustomerdetail.Message = str_Detail
             Customersdetail.Add(tmpcustomerdetail)
 
         End Try
@@ -404,8 +402,7 @@ Partial Public Class Main_Frm
         str_File = str_Folder & str_File
         ' On first run a default ServerConfig_Cls is written, so the read below loads defaults.
         If Not File.Exists(str_File) Then
-            Dim serverCfg As New ServerConfig_Cls
-            MySerializer_Cls.SerializeIntoFile(str_File, serverCfg)
+            MySerializer_Cls.SerializeIntoFile(str_File, New ServerConfig_Cls)
         End If
 
         If File.Exists(str_File) Then

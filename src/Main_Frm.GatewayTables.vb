@@ -562,7 +562,7 @@ Partial Public Class Main_Frm
     Private Function CheckGatewayTablesColumn() As Boolean
         Dim strSQL As String = ""
         Dim ExecStatus As Integer = 0
-        Dim resultTable As New DataTable
+        Dim resultTable As DataTable
         Dim intCount As Integer = 0
 
         Try

@@ -158,12 +158,9 @@ Partial Public Class Main_Frm
     ''' only a logging failure makes it non-empty.
     ''' </summary>
     Public Function TestConnection(ByVal str_ClientVer As String) As String
-        Dim _Internal As String = ""
-        Dim _fun As String = ""
-        Dim str_LogMessage As String = ""
-
-        _fun = "TestConnection"
-        str_LogMessage = "Parameters, Client Version : " & str_ClientVer
+        Dim _Error As String = ""
+        Dim _fun As String = "TestConnection"
+        Dim str_LogMessage As String = "Parameters, Client Version : " & str_ClientVer
 
         Lobj_Logger.LogEntry("", _fun, str_LogMessage, TraceEventType.Information)
 
@@ -179,7 +176,7 @@ Partial Public Class Main_Frm
         Catch ex As Exception
             str_LogMessage += ", Result : Error, Exception : " & ex.Message
 
-            _Internal = ex.Message
+            _Error = ex.Message
 
             Lobj_Logger.LogException("", _fun, ex)
         End Try
@@ -188,7 +185,7 @@ Partial Public Class Main_Frm
 
         AddToList(str_LogMessage)
 
-        Return _Internal
+        Return _Error
     End Function
 
     Public Function CheckDisable(ByVal str_DeviceID As String) As Boolean
@@ -249,7 +246,7 @@ Partial Public Class Main_Frm
                 notif.Detail = str_Detail
 
                 ' The notice goes only to the accounting user from the database config.
-                notif.Recipients.Add(Lobj_DatabaseConfig.AcUser.ToString())
+                notif.Recipients.Add(Lobj_DatabaseConfig.AcUser)
 
                 notif.Save()
             End If
@@ -316,7 +313,6 @@ Partial Public Class Main_Frm
     Private Sub SaveSetting()
         Dim Str_Result As String = ""
         Dim _fun As String = "SaveSetting"
-        Dim _Internal As String = "Save Data"
         Dim _Result As Integer = 0
         Dim _ResultGeneralSetting As Boolean = False
         Dim _ResultPrintingSetting As Boolean = False
@@ -389,8 +385,6 @@ Partial Public Class Main_Frm
     Private Sub SaveDelayProgramToxmlFile()
         Dim Str_Result As String = ""
         Dim _fun As String = "SaveDelayProgramToxamlFile"
-        Dim _Internal As String = "Save Data"
-        Dim _Result As Integer = 0
 
         Try
             ' Database, accounting and dongle fields are copied unchanged from
