@@ -93,9 +93,8 @@ Partial Public Class GatewayServer
 
         Public Sub Send(obj_Msg As Message)
 
-            Dim str_Msg As String = ""
+            Dim str_Msg As String = obj_Msg.ToString
             Dim byt_Msg() As Byte
-            str_Msg = obj_Msg.ToString
 
             Try
 
@@ -219,11 +218,9 @@ Partial Public Class GatewayServer
 
         Private Function IsCompleteMsgFrame(str_Rx As String) As Boolean
 
-            Dim lng_MsgLen As Long = 0
-
             If str_Rx.Length < 4 Then Return False
 
-            lng_MsgLen = GetMsgFrameLength(str_Rx)
+            Dim lng_MsgLen As Long = GetMsgFrameLength(str_Rx)
             If Not IsValidMsgFrameLength(lng_MsgLen) Then Return False
             If str_Rx.Length >= lng_MsgLen + 4 Then Return True
 

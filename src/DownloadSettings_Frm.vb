@@ -107,9 +107,8 @@ Public Class DownloadSettings_Frm
         Me.Close()
     End Sub
     Private Sub Save_Btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Save_Btn.Click
-        Dim int_Result As Integer = 0
         Lobj_DBSetting.ExecuteNonQuery("Delete from Z_DownloadSetting where DeviceId='" & SQLString(str_DeviceId) & "'")
-        int_Result = Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & SQLString(str_DeviceId) & "','" & CBool(Outstanding_CheckBox.Checked) & "', '" & CBool(Aging_CheckBox.Checked) & "',1 )")
+        Dim int_Result As Integer = Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadSetting (DeviceID,Outstanding,Aging,HasDownloadSetting)VALUES ('" & SQLString(str_DeviceId) & "','" & Outstanding_CheckBox.Checked & "', '" & Aging_CheckBox.Checked & "',1 )")
         Lobj_DBSetting.ExecuteNonQuery("Delete from Z_DownloadItemTypeSetting where DeviceId='" & SQLString(str_DeviceId) & "'")
         For Each Ltmp_ItemTypeReturn In ItemType_CheckedListBox.CheckedItems
             int_Result = Math.Min(int_Result, Lobj_DBSetting.ExecuteNonQuery("insert into Z_DownloadItemTypeSetting (DeviceID,ItemType)VALUES('" & SQLString(str_DeviceId) & "', N'" & SQLString(Ltmp_ItemTypeReturn.ToString) & "' )"))

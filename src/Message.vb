@@ -15,14 +15,12 @@ Partial Public Class GatewayServer
 
         Public Sub New(ByRef str_Msg As String)
 
-            Dim str_HeaderLen As String = str_Msg.Substring(0, 4)
-            Dim str_Header As String = str_Msg.Substring(4, 10)
-            Dim int_HeaderLen As Integer = 0
-            Dim str_Content As String = ""
+            Dim str_MsgLen As String = str_Msg.Substring(0, 4)
+            Dim str_Header As String = str_Msg.Substring(4, Header.HeaderLength)
 
-            int_HeaderLen = Convert.ToByte(Asc(str_HeaderLen(0))) * &H1000000 + Convert.ToByte(Asc(str_HeaderLen(1))) * &H10000 + Convert.ToByte(Asc(str_HeaderLen(2))) * &H100 + Convert.ToByte(Asc(str_HeaderLen(3)))
-            str_Content = str_Msg.Substring(14, int_HeaderLen - 10)
-            str_Msg = str_Msg.Substring(4 + int_HeaderLen)
+            Dim int_MsgLen As Integer = Convert.ToByte(Asc(str_MsgLen(0))) * &H1000000 + Convert.ToByte(Asc(str_MsgLen(1))) * &H10000 + Convert.ToByte(Asc(str_MsgLen(2))) * &H100 + Convert.ToByte(Asc(str_MsgLen(3)))
+            Dim str_Content As String = str_Msg.Substring(14, int_MsgLen - Header.HeaderLength)
+            str_Msg = str_Msg.Substring(4 + int_MsgLen)
 
             Lobj_Header = New Message.Header(str_Header)
             Lobj_Content = New Message.Content(str_Content)
@@ -60,7 +58,6 @@ Partial Public Class GatewayServer
 
             Dim byt_MsgLen() As Byte
             Dim sb_Msg, sb_MsgAll As New System.Text.StringBuilder
-            Dim str_Msg As String = ""
             Try
 
                 If MsgHeader.SeqNo = 0 Then MsgHeader.SeqNo = GetNextSeqNo()
@@ -69,9 +66,7 @@ Partial Public Class GatewayServer
 
                 If MsgContent.ContentInText IsNot Nothing AndAlso MsgContent.ContentInText <> "" Then
                     If MsgHeader.Version > 1 Then
-                        Dim byt_Content() As Byte = Nothing
-                        ReDim byt_Content(System.Text.Encoding.Unicode.GetBytes(MsgContent.ContentInText).Length - 1)
-                        byt_Content = System.Text.Encoding.Unicode.GetBytes(MsgContent.ContentInText)
+                        Dim byt_Content() As Byte = System.Text.Encoding.Unicode.GetBytes(MsgContent.ContentInText)
                         For I As Integer = 0 To byt_Content.Length - 1
                             sb_Msg.Append(Chr(byt_Content(I)))
                         Next
@@ -80,7 +75,6 @@ Partial Public Class GatewayServer
                     End If
                 End If
 
-                byt_MsgLen = New Byte(3) {}
                 byt_MsgLen = GetMsgLenInBytes(sb_Msg.ToString.Length)
                 sb_MsgAll.Append(Chr(byt_MsgLen(0)))
                 sb_MsgAll.Append(Chr(byt_MsgLen(1)))
@@ -88,8 +82,7 @@ Partial Public Class GatewayServer
                 sb_MsgAll.Append(Chr(byt_MsgLen(3)))
                 sb_MsgAll.Append(sb_Msg.ToString)
 
-                str_Msg = sb_MsgAll.ToString
-                Return str_Msg
+                Return sb_MsgAll.ToString
 
             Catch ex As Exception
 
@@ -234,17 +227,16 @@ Partial Public Class GatewayServer
 
             Public Overrides Function ToString() As String
 
-                Dim byt_MsgLen() As Byte
+                Dim byt_SeqNo() As Byte
                 Dim sb_Header As New System.Text.StringBuilder(HeaderLength)
 
                 Try
 
-                    byt_MsgLen = New Byte(3) {}
-                    byt_MsgLen = GetSeqNoInBytes(SeqNo)
-                    sb_Header.Append(Chr(byt_MsgLen(0)))
-                    sb_Header.Append(Chr(byt_MsgLen(1)))
-                    sb_Header.Append(Chr(byt_MsgLen(2)))
-                    sb_Header.Append(Chr(byt_MsgLen(3)))
+                    byt_SeqNo = GetSeqNoInBytes(SeqNo)
+                    sb_Header.Append(Chr(byt_SeqNo(0)))
+                    sb_Header.Append(Chr(byt_SeqNo(1)))
+                    sb_Header.Append(Chr(byt_SeqNo(2)))
+                    sb_Header.Append(Chr(byt_SeqNo(3)))
                     sb_Header.Append(Chr(CType([Function], Integer)))
                     sb_Header.Append(Chr(Version))
                     sb_Header.Append(Space(4))

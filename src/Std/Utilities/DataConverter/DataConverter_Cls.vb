@@ -9,18 +9,18 @@ Namespace Std.Utilities.DataConverter
         ''' </summary>
         Public Shared Function GetDoubleFrom8Bytes(ByVal int64_From As Int64) As Double
             Dim boo_Neg As Boolean = (&H8000000000000000 And int64_From) <> 0
-            Dim int32_Fraction As Int64
+            Dim int64_Fraction As Int64
             Dim int32_Exponent As Int32 = ((&H7FF0000000000000 And int64_From) >> 52) - 1023
             Dim db_Fraction As Double = 1 / 2
             Dim db_Value As Double = IIf(int32_Exponent = -1023, 0, 1)
             If int32_Exponent = -1023 Then int32_Exponent = -1022
 
-            int32_Fraction = &H8000000000000
+            int64_Fraction = &H8000000000000
             ' Bits are read from the highest down, each worth half the previous: bit 51 adds 1/2,
             ' bit 50 adds 1/4.
-            While int32_Fraction > 0
-                If (int32_Fraction And int64_From) Then db_Value += db_Fraction
-                int32_Fraction >>= 1
+            While int64_Fraction > 0
+                If (int64_Fraction And int64_From) Then db_Value += db_Fraction
+                int64_Fraction >>= 1
                 db_Fraction /= 2
             End While
 

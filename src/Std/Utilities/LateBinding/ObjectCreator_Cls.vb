@@ -6,10 +6,9 @@ Namespace Std.Utilities.LateBinding
     Public Class ObjectCreator_Cls
         Public Shared Function NewObject(ByVal str_ClassName As String) As Object
             Try
-                Dim obj_target As Object = Nothing
                 ' First try the calling assembly; CreateInstance returns Nothing rather than
                 ' throwing when the type is not found there.
-                obj_target = System.Reflection.Assembly.GetCallingAssembly().CreateInstance(str_ClassName)
+                Dim obj_target As Object = System.Reflection.Assembly.GetCallingAssembly().CreateInstance(str_ClassName)
                 If Not obj_target Is Nothing Then Return obj_target
 
                 Dim str_temp As String = str_ClassName
